@@ -1,0 +1,54 @@
+Partial Class EditRuleForm
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents ToolTip1 As System.Windows.Forms.ToolTip
+    Friend WithEvents GroupBoxCopyConflicts As System.Windows.Forms.GroupBox
+    Friend WithEvents CopyActionTargetFileNewerThanSourceFile As System.Windows.Forms.ComboBox
+    Friend WithEvents LabelCopyActionTargetFileNewerThanSourceFile As System.Windows.Forms.Label
+    Friend WithEvents VerifyResultWithCRC As System.Windows.Forms.RadioButton
+    Friend WithEvents VerifyResultWithSHA1 As System.Windows.Forms.RadioButton
+    Friend WithEvents VerifyResultWithMD5 As System.Windows.Forms.RadioButton
+    Friend WithEvents TabVersioning As System.Windows.Forms.TabPage
+    Friend WithEvents GroupBoxHandlingDeletedFiles As System.Windows.Forms.GroupBox
+    Friend WithEvents HistoryFolder As System.Windows.Forms.TextBox
+    Friend WithEvents DeleteTimeStampedFilesToFolder As System.Windows.Forms.RadioButton
+    Friend WithEvents DeleteFilesToTimeStampedFolder As System.Windows.Forms.RadioButton
+    Friend WithEvents DeleteFilesPermanently As System.Windows.Forms.RadioButton
+    Friend WithEvents DeleteFilesToRecycleBin As System.Windows.Forms.RadioButton
+    Friend WithEvents GroupBoxHistory As System.Windows.Forms.GroupBox
+    Friend WithEvents DeleteMovedFilesAfterTimeType As System.Windows.Forms.ComboBox
+    Friend WithEvents DeleteMovedFilesAfterNumber As System.Windows.Forms.NumericUpDown
+    Friend WithEvents DeleteFilesFromHistory As System.Windows.Forms.CheckBox
+    Friend WithEvents LinkLabelHistoryFolder As System.Windows.Forms.LinkLabel
+    Friend WithEvents CommandAfterSynchronization As System.Windows.Forms.TextBox
+    Friend WithEvents LabelCommandAfterSync As System.Windows.Forms.Label
+    Friend WithEvents CommandBeforeSynchronization As System.Windows.Forms.TextBox
+    Friend WithEvents LabelCommandBeforeSync As System.Windows.Forms.Label
+    Friend WithEvents GroupBoxCommands As System.Windows.Forms.GroupBox
+    Friend WithEvents WaitUntilCommandIsReady As System.Windows.Forms.CheckBox
+    Friend WithEvents UseSyncDatabase As System.Windows.Forms.CheckBox
+    Friend WithEvents GroupBoxComparison As System.Windows.Forms.GroupBox
+    Friend WithEvents CompareFilesByContent As System.Windows.Forms.RadioButton
+    Friend WithEvents CompareFilesByDateAndSize As System.Windows.Forms.RadioButton
+    Friend WithEvents RunCommandsAlsoDuringScan As System.Windows.Forms.CheckBox
+    Friend WithEvents UseDefaultHistoryLocation As System.Windows.Forms.CheckBox
+    Friend WithEvents LabelNoteCompareFilesByContent As System.Windows.Forms.Label
+    Friend WithEvents PictureBox1 As System.Windows.Forms.PictureBox
+    Friend WithEvents PictureBox3 As System.Windows.Forms.PictureBox
+    Friend WithEvents PictureBox2 As System.Windows.Forms.PictureBox
+    Friend WithEvents LabelFilesChangedLastDays_2 As System.Windows.Forms.Label
+    Friend WithEvents FilterFilesChangedLastDaysValue As System.Windows.Forms.NumericUpDown
+    Friend WithEvents FilterFilesChangedLastDaysActive As System.Windows.Forms.CheckBox
+    Friend WithEvents LinkLabelFolderFilter As System.Windows.Forms.LinkLabel
+    Friend WithEvents FilterFilesMaximumSizeActive As System.Windows.Forms.CheckBox
+    Friend WithEvents LabelFilterFilesMaximumSize_2 As System.Windows.Forms.Label
+    Friend WithEvents LinkLabelFilterFileShouldMatch As System.Windows.Forms.LinkLabel
+    Friend WithEvents LinkLabelFilterFileShouldNotMatch As System.Windows.Forms.LinkLabel
+    Friend WithEvents FilterFoldersMaximumDateActive As System.Windows.Forms.CheckBox
+    Friend WithEvents FilterFoldersMaximumDateDate As System.Windows.Forms.DateTimePicker
+    Friend WithEvents FilterFoldersMaximumDateTime As System.Windows.Forms.DateTimePicker
+    Friend WithEvents FilterFoldersSkipSubfoldersActive As System.Windows.Forms.CheckBox
+    Friend WithEvents IncludeNTFSJunctions As System.Windows.Forms.CheckBox
+    Friend WithEvents CompareFilesBySize As System.Windows.Forms.RadioButton
+    Friend WithEvents FilterFilesSkipZeroByteFiles As System.Windows.Forms.CheckBox
+End Class

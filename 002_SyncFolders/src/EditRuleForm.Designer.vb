@@ -1,0 +1,55 @@
+Partial Class EditRuleForm
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents OK_Button As System.Windows.Forms.Button
+    Friend WithEvents Cancel_Button As System.Windows.Forms.Button
+    Friend WithEvents TabControl1 As System.Windows.Forms.TabControl
+    Friend WithEvents TabGeneral As System.Windows.Forms.TabPage
+    Friend WithEvents GroupBoxGeneral As System.Windows.Forms.GroupBox
+    Friend WithEvents LabelTargetFolder As System.Windows.Forms.LinkLabel
+    Friend WithEvents LabelSourceFolder As System.Windows.Forms.LinkLabel
+    Friend WithEvents RuleDescription As System.Windows.Forms.TextBox
+    Friend WithEvents IncludeSubFolders As System.Windows.Forms.CheckBox
+    Friend WithEvents TargetFolder As System.Windows.Forms.TextBox
+    Friend WithEvents SourceFolder As System.Windows.Forms.TextBox
+    Friend WithEvents LabelDescription As System.Windows.Forms.Label
+    Friend WithEvents GroupBoxAction As System.Windows.Forms.GroupBox
+    Friend WithEvents SyncTypeSynchronize As System.Windows.Forms.RadioButton
+    Friend WithEvents SyncTypeBackup As System.Windows.Forms.RadioButton
+    Friend WithEvents SyncTypeCopy As System.Windows.Forms.RadioButton
+    Friend WithEvents TabFilters As System.Windows.Forms.TabPage
+    Friend WithEvents GroupBoxAttributeFilters As System.Windows.Forms.GroupBox
+    Friend WithEvents MaxMB As System.Windows.Forms.NumericUpDown
+    Friend WithEvents FilterIncludeHidden As System.Windows.Forms.CheckBox
+    Friend WithEvents FilterIncludeSystem As System.Windows.Forms.CheckBox
+    Friend WithEvents FilterIncludeReadOnly As System.Windows.Forms.CheckBox
+    Friend WithEvents GroupBoxFileFilter As System.Windows.Forms.GroupBox
+    Friend WithEvents FilterFileNotEnd As System.Windows.Forms.TextBox
+    Friend WithEvents FilterFileEnd As System.Windows.Forms.TextBox
+    Friend WithEvents TabAdvanced As System.Windows.Forms.TabPage
+    Friend WithEvents GroupBoxAdvancedOptions As System.Windows.Forms.GroupBox
+    Friend WithEvents VerifySynchronizationResult As System.Windows.Forms.CheckBox
+    Friend WithEvents SyncLockedFiles As System.Windows.Forms.CheckBox
+    Friend WithEvents SyncOnlyIfFilesExistOnBothSides As System.Windows.Forms.CheckBox
+    Friend WithEvents RuleNumber As System.Windows.Forms.TextBox
+    Friend WithEvents LabelRuleNumber As System.Windows.Forms.Label
+    Friend WithEvents GroupBoxFilterOther As System.Windows.Forms.GroupBox
+    Friend WithEvents ButtonPreviousRule As System.Windows.Forms.Button
+    Friend WithEvents ButtonNextRule As System.Windows.Forms.Button
+    Friend WithEvents RuleChecked As System.Windows.Forms.CheckBox
+    Friend WithEvents LabelSyncTypeExplanation As Label
+    Friend WithEvents SyncEmptySubFolders As CheckBox
+    Friend WithEvents UseShadowVolumeCopy As CheckBox
+    Friend WithEvents FilterFileShouldNotMatch As TextBox
+    Friend WithEvents FilterFileShouldMatch As TextBox
+    Friend WithEvents TabCompare As TabPage
+    Friend WithEvents GroupBoxSyncConflicts As GroupBox
+    Friend WithEvents ActionSourceFileChangedTargetFileDeleted As ComboBox
+    Friend WithEvents ActionSourceFileDeletedTargetFileChanged As ComboBox
+    Friend WithEvents ActionSourceFileChangedTargetFileChanged As ComboBox
+    Friend WithEvents ActionSourceFileAddedTargetFileAdded As ComboBox
+    Friend WithEvents LabelActionSourceFileAddedTargetFileAdded As Label
+    Friend WithEvents LabelActionSourceFileChangedTargetFileDeleted As Label
+    Friend WithEvents LabelActionSourceFileDeletedTargetFileChanged As Label
+    Friend WithEvents LabelActionSourceFileChangedTargetFileChanged As Label
+End Class

@@ -1,0 +1,55 @@
+Partial Class MainForm
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents InformationFrame As System.Windows.Forms.GroupBox
+    Friend WithEvents LMBDeleted As System.Windows.Forms.Label
+    Friend WithEvents LMBSynhronized As System.Windows.Forms.Label
+    Friend WithEvents LabelElapsedTime As System.Windows.Forms.Label
+    Friend WithEvents LFoldersSynchronized As System.Windows.Forms.Label
+    Friend WithEvents LabelNumberOfErrors As System.Windows.Forms.Label
+    Friend WithEvents LFilesSynchronized As System.Windows.Forms.Label
+    Friend WithEvents LFoldersDeleted As System.Windows.Forms.Label
+    Friend WithEvents ComDetails As System.Windows.Forms.Button
+    Friend WithEvents ComErrors As System.Windows.Forms.Button
+    Friend WithEvents TabControl1 As System.Windows.Forms.TabControl
+    Friend WithEvents TabPage2 As System.Windows.Forms.TabPage
+    Friend WithEvents TabPage1 As System.Windows.Forms.TabPage
+    Friend WithEvents LFilesDeleted As System.Windows.Forms.Label
+    Friend WithEvents RightMouseEditRule As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolTipForButtons As System.Windows.Forms.ToolTip
+    Friend WithEvents OptionsToHaveShortcutsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents NewFileHidden As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents OpenFileHidden As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SaveFileHidden As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents CreateRuleHidden As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents EditRulehidden As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents CopyRulehidden As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator3 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents RightMouseExcludeRule As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ColumnUseVolumeShadowCopy As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnDeleteFilesToRecycleBin As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnFileNamesMatch As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnFileNamesNotMatch As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnActionSourceFileAddedTargetFileAdded As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnActionSourceFileChangedTargetFileChanged As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnActionSourceFileDeletedTargetFileChanged As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnActionSourceFileChangedTargetFileDeleted As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnDeleteFilesPermanently As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnDeleteFilesToTimeStampedFolder As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnNotUsedAnymore As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnDeleteTimeStampedFilesFolder As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnHistoryFolder As System.Windows.Forms.ColumnHeader
+    Friend WithEvents LNewVersion As System.Windows.Forms.LinkLabel
+    Friend WithEvents ToolStripSettings As System.Windows.Forms.ToolStrip
+    Friend WithEvents ToolStripSplitButtonHelp As System.Windows.Forms.ToolStripSplitButton
+    Friend WithEvents AboutSyncFoldersToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSplitButtonSettings As System.Windows.Forms.ToolStripSplitButton
+    Friend WithEvents HelpToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator8 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents SettingsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator10 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ViewLogFileToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents CheckForUpdatesToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents DownloadSyncFoldersToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator11 As System.Windows.Forms.ToolStripSeparator
+End Class

@@ -1,0 +1,54 @@
+Partial Class MainForm
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents FindFilesAndFoldersToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator17 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents RecycleBinToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ScheduledTasksToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents HelpToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ComTabScanCopy As System.Windows.Forms.Button
+    Friend WithEvents ComTabSynchronizeCopy As System.Windows.Forms.Button
+    Friend WithEvents MessageFrame As System.Windows.Forms.GroupBox
+    Friend WithEvents StatusLabel As System.Windows.Forms.Label
+    Friend WithEvents ProgressIndicatorImage As PictureBoxEnhanced
+    Friend WithEvents LabelSFVersionBanner As System.Windows.Forms.Label
+    Private WithEvents LabelSyncFoldersBanner As System.Windows.Forms.Label
+    Friend WithEvents ComSaveRules As Button
+    Friend WithEvents PicTureBoxTopBanner As PictureBox
+    Friend WithEvents TotalFiles As TextBox
+    Friend WithEvents TotalTimeSpent As TextBox
+    Friend WithEvents TotalBytesDeleted As TextBox
+    Friend WithEvents FoldersDeleted As TextBox
+    Friend WithEvents FilesDeleted As TextBox
+    Friend WithEvents NumberOfErrors As TextBox
+    Friend WithEvents TotalBytesSynchronized As TextBox
+    Friend WithEvents TotalFolders As TextBox
+    Friend WithEvents ToolStripDropDownRules As ToolStripDropDownButton
+    Friend WithEvents ToolStripFileNew As ToolStripMenuItem
+    Friend WithEvents ToolStripFileOpen As ToolStripMenuItem
+    Friend WithEvents ToolStripFileClose As ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator4 As ToolStripSeparator
+    Friend WithEvents ToolStripFileSave As ToolStripMenuItem
+    Friend WithEvents ToolStripFileSaveAs As ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator5 As ToolStripSeparator
+    Friend WithEvents ToolStripImportRules As ToolStripMenuItem
+    Friend WithEvents ToolStripSendMail As ToolStripMenuItem
+    Friend WithEvents ToolStripSeparatorBeforeRecentFilesMenu As ToolStripSeparator
+    Friend WithEvents ToolStripRecentFilesAll As ToolStripMenuItem
+    Friend WithEvents ToolStripRecentFile1 As ToolStripMenuItem
+    Friend WithEvents ToolStripRecentFile2 As ToolStripMenuItem
+    Friend WithEvents ToolStripRecentFile3 As ToolStripMenuItem
+    Friend WithEvents ToolStripRecentFile4 As ToolStripMenuItem
+    Friend WithEvents ToolStripRecentFile5 As ToolStripMenuItem
+    Friend WithEvents ToolStripRecentFile6 As ToolStripMenuItem
+    Friend WithEvents ToolStripRecentFile7 As ToolStripMenuItem
+    Friend WithEvents ToolStripRecentFile8 As ToolStripMenuItem
+    Friend WithEvents ToolStripRecentFile9 As ToolStripMenuItem
+    Friend WithEvents ToolStripCreateOrEditTask As ToolStripMenuItem
+    Friend WithEvents CopyActionTargetFileNewerThanSourceFile As ColumnHeader
+    Friend WithEvents ColumnVerifyResultHashingMethod As ColumnHeader
+    Friend WithEvents ImageList1 As ImageList
+    Friend WithEvents ColumnDeleteFilesFromHistory As ColumnHeader
+    Friend WithEvents ColumnDeleteFilesFromHistoryAfterNumber As ColumnHeader
+    Friend WithEvents ColumnDeleteFilesFromHistoryAfterTimeType As ColumnHeader
+End Class

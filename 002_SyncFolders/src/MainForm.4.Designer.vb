@@ -1,0 +1,56 @@
+Partial Class MainForm
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents ColumnCommandBeforeSynchronization As ColumnHeader
+    Friend WithEvents ColumnCommandAfterSynchronization As ColumnHeader
+    Friend WithEvents ColumnWailUntilCommandIsReady As ColumnHeader
+    Friend WithEvents DonateToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator7 As ToolStripSeparator
+    Friend WithEvents ColumnUseSyncDatabase As ColumnHeader
+    Friend WithEvents ToolStripDeleteTask As ToolStripMenuItem
+    Friend WithEvents ToolStripSeparatorBeforeTasksOptions As ToolStripSeparator
+    Friend WithEvents ToolStripRuleCommands As ToolStripButton
+    Friend WithEvents ColumnCompareFilesBy As ColumnHeader
+    Friend WithEvents ColumnRunCommandsAlsoDuringScan As ColumnHeader
+    Friend WithEvents ColumnRuleBackColor As ColumnHeader
+    Friend WithEvents ColumnRuleForeColor As ColumnHeader
+    Friend WithEvents ColumnUseDefaultHistoryLocation As ColumnHeader
+    Friend WithEvents CheckAllDownloadLocationsToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents DownloadVersionInformationMultipleTimesToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents ToolStripCreateRule As ToolStripButton
+    Friend WithEvents ToolStripEditRule As ToolStripButton
+    Friend WithEvents ToolStripCopyRule As ToolStripButton
+    Friend WithEvents ToolStripDeleteRule As ToolStripButton
+    Friend WithEvents ToolStripSeparator1 As ToolStripSeparator
+    Friend WithEvents ToolStripMoveRuleUp As ToolStripButton
+    Friend WithEvents ToolStripMoveRuleDown As ToolStripButton
+    Friend WithEvents ToolStripSeparator2 As ToolStripSeparator
+    Friend WithEvents ToolStripRenumberRules As ToolStripButton
+    Friend WithEvents ToolStripSelectAllRules As ToolStripButton
+    Friend WithEvents ToolStripDeselectAllRules As ToolStripButton
+    Friend WithEvents ToolStripSeparatorBeforeTasksButtons As ToolStripSeparator
+    Friend WithEvents ToolStripRuleColoring As ToolStripButton
+    Friend WithEvents ToolStripButtonCreateOrEditTask As ToolStripButton
+    Friend WithEvents ToolStripButtonMailResults As ToolStripButton
+    Friend WithEvents ToolStripMailResults As ToolStripMenuItem
+    Friend WithEvents ColumnFilterFilesChangedLastDaysActive As ColumnHeader
+    Friend WithEvents ColumnFilterFilesChangedLastDaysValue As ColumnHeader
+    Friend WithEvents ColumnFilterFilesMaximumSizeActive As ColumnHeader
+    Friend WithEvents ToolStripSwapFolders As ToolStripButton
+    Friend WithEvents ToolStripUndo As ToolStripButton
+    Friend WithEvents ToolStripSeparator6 As ToolStripSeparator
+    Friend WithEvents ToolStripRedo As ToolStripButton
+    Friend WithEvents UndoHidden As ToolStripMenuItem
+    Friend WithEvents RedoHidden As ToolStripMenuItem
+    Friend WithEvents ColumnFilterFoldersMaximumDateActive As ColumnHeader
+    Friend WithEvents ColumnFilterFoldersMaximumDateTime As ColumnHeader
+    Friend WithEvents ColumnFilterFoldersSkipSubfoldersActive As ColumnHeader
+    Friend WithEvents ColumnIncludeNTFSJunctions As ColumnHeader
+    Friend WithEvents ColumnSubfoldersToInclude As ColumnHeader
+    Friend WithEvents ColumnSubfoldersToExclude As ColumnHeader
+    Friend WithEvents ColumnFilterFilesSkipZeroByteFiles As ColumnHeader
+    Friend WithEvents LabelProgressSpeed As Label
+    Friend WithEvents LabelProgressMessage As Label
+    Friend WithEvents SpeedLabel As Label
+    Friend WithEvents SplitContainer1 As SplitContainer
+End Class

@@ -1,0 +1,56 @@
+Partial Class MainForm
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents MainMenu As System.Windows.Forms.MenuStrip
+    Friend WithEvents OpenFileDialog As System.Windows.Forms.OpenFileDialog
+    Friend WithEvents SaveFileDialog As System.Windows.Forms.SaveFileDialog
+    Friend WithEvents Help As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents NotifyIcon1 As System.Windows.Forms.NotifyIcon
+    Friend WithEvents SystemTrayMenu As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents SystemTrayOpen As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SystemTrayStopCurrentProcess As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator12 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents SystemTrayExitProgram As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents RightMouseClickRules As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents RightMouseIncludeRule As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator14 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents RightMouseExploreSourceFolder As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents RightMouseExploreTargetFolder As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator15 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents RightMouseCopyRule As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents RightMouseDeleteRule As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator13 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents RightMouseMoveRuleUp As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents RightMouseMoveRuleDown As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripRulesFile As System.Windows.Forms.ToolStrip
+    Friend WithEvents ToolStripSeparator18 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents Rules As ListViewEx
+    Friend WithEvents EmptyColumn As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnID As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnName As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnSourceFolder As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnType As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnTargetFolder As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnSubfolders As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnDeleteEachFile As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnFilesBeginWith As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnFilesNotBeginWith As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnFilesEndWith As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnFilesNotEndWith As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnIncludeReadOnlyFiles As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnIncludeSystemFiles As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnIncludeHiddenFiles As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnFiltersCaseSensitive As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnMaxMB As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnSkipFolders As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnDeleteFiles As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnSynchronizeLockedFiles As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnSynchronizeEmptySubFolders As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnVerifySyncResult As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnSynchronizeOnlyIfExistsInSourceAndTargetFolder As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnRuleIsChecked As System.Windows.Forms.ColumnHeader
+    Friend WithEvents EnableLoggingnotVisibleToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ComTabSynchronize As System.Windows.Forms.Button
+    Friend WithEvents ComTabScan As System.Windows.Forms.Button
+    Friend WithEvents ToolStripLastLabel As System.Windows.Forms.ToolStripLabel
+End Class
