@@ -327,7 +327,7 @@ Partial Public Class FilesForm
                                 'Windows.Forms.TreeView.selectedNode is not the property to insert but the retrieve!
                                 If FullPathOfSelectedNode <> FoundSyncResult.ReferenceToTreeNode.ToLower Then
                                     Dim aNodeToSelect As TreeNode
-                                    aNodeToSelect = MakeAndOrGetTreeNode(FoundSyncResult.ReferenceToTreeNode)
+                                    aNodeToSelect = MakeAndOrGetTreeNode(FoundSyncResult.ReferenceToTreeNode, False)
                                     TreeView1.SelectedNode = aNodeToSelect
                                 End If
                             Catch ex As Exception
@@ -343,12 +343,12 @@ Partial Public Class FilesForm
                         End If
 
                         If CreateDetailFolder Then
-                            FillFoundVisibleResultLinksArray(GetSelectedNode, True)    'moved after creation
+                            FillFoundVisibleResultLinksArray(GetSelectedNode, True, True)    'moved after creation
                         End If
                     Else
                         ' Without the tree, every result is visible, so the list is built from the
                         ' whole array.
-                        FillFoundVisibleResultLinksArray(Nothing, True)
+                        FillFoundVisibleResultLinksArray(Nothing, True, True)
                     End If
                 End If
             Catch ex1 As NullReferenceException

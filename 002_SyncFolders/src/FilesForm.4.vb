@@ -6,7 +6,7 @@ Imports SyncFolders.General
 
 Partial Public Class FilesForm
     Inherits System.Windows.Forms.Form
-    Private WithEvents LVSubClasser, TreeViewSubClasser As SubClassing           'Constructor needs windows handle
+    Private WithEvents LVSubClasser As SubClassing           'Constructor needs windows handle
 
 #Region "FilesView"
     Private Sub FilesView_DrawSubItem(ByVal sender As Object, ByVal e As System.Windows.Forms.DrawListViewSubItemEventArgs) Handles FilesView.DrawSubItem

@@ -15,9 +15,9 @@ Partial Public Class MainForm
   ''' </summary>
   Friend CurrentSimulateOnly As Boolean = True
   Private PrevPanel2Width As Int32 = 0
-  Private RulesSizeHasChangedTimer As New Timer
-  Private ActivateSFTimer As New Timer
-  Friend SynchronizeDirectlyTimer As New Timer
+  Private WithEvents RulesSizeHasChangedTimer As New Timer
+  Private WithEvents ActivateSFTimer As New Timer
+  Friend WithEvents SynchronizeDirectlyTimer As New Timer
   Public ChangesDoneInCurrentFile As Boolean = False
   Private ColorLabelNewVersion As Color = Color.FromArgb(255, 255, 50)
   Public LogUserActionForUndo As Boolean = True

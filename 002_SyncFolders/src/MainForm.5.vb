@@ -13,7 +13,7 @@ Partial Public Class MainForm
     Friend WithEvents TmpGroupBoxForMinimumSizeHeight As System.Windows.Forms.GroupBox
 
     'PRIVATE TYPES
-    Private Enum START_MODE
+    Friend Enum START_MODE
         ''' <summary>
         ''' Normal is zero, so an unassigned START_MODE variable defaults to Normal.
         ''' </summary>
@@ -25,7 +25,7 @@ Partial Public Class MainForm
     ''' <summary>
     ''' Copies of this structure share one Rules list, and Rules stays Nothing until assigned.
     ''' </summary>
-    Private Structure RULES_FILE_INFO
+    Public Structure RULES_FILE_INFO
         Public TopItemIndex As Integer
         Public Rules As List(Of ListViewItem)
         Public UseItemBackColorsOfSyncFolders As Boolean

@@ -3,9 +3,6 @@ Imports Microsoft.Win32.TaskScheduler
 Partial Public Class MainForm
     Inherits System.Windows.Forms.Form
 
-    Private WithEvents RulesSizeHasChangedTimer As System.Windows.Forms.Timer
-    Private WithEvents ActivateSFTimer As System.Windows.Forms.Timer
-    Private WithEvents SynchronizeDirectlyTimer As System.Windows.Forms.Timer
     Private WithEvents MainFormSubClassing As SubClassing
     Private WithEvents TaskbarNotifier1 As TaskBarNotifier
     Private WithEvents NewUpdateAvailableNotifier1 As TaskBarNotifier

@@ -609,7 +609,7 @@ Partial Module SyncProcessing
   ' Führt Vor- bzw. Nachfolgende Befehle aus und wartet auf das Ende des letzen Befehles.
   '
 
-  Private Sub ExecuteCommand(ByVal iCommand As String, ByVal BeforeSync As Boolean)
+  Friend Sub ExecuteCommand(ByVal iCommand As String, Optional ByVal BeforeSync As Boolean = False)
 
     Dim ProcessCommand As New Process()
     Dim ProcessStartInfo As New ProcessStartInfo()
