@@ -278,7 +278,7 @@ Partial Public Class FilesForm
                     FoundSyncResult.RuleNumber = TemporaryListViewItemInfo.RuleNumber
                     ' The link or junction flag is taken from the same side that supplies the
                     ' icon.
-                    If FoundSyncResult.UseSourceOrTargetForIcon = SynchronizationResult.SOURCE_OR_TARGET_FOLDER.RuleSourceFolder Then
+                    If FoundSyncResult.UseSourceOrTargetForIcon = SynchronizationResult.SOURCE_OR_TARGET_FOLDER.SourceFolder Then
                         IsSymBolicLinkOrJunction = FoundSyncResult.SourceIsSymBolicLinkOrJunction
                     Else
                         IsSymBolicLinkOrJunction = FoundSyncResult.TargetIsSymBolicLinkOrJunction
@@ -415,7 +415,7 @@ Partial Public Class FilesForm
         'we create the folder from the parent to the sub
         If KeyOfCurrentDirectory <> FullPathForTree Then
 
-            If UseFolderForIcon = SynchronizationResult.SOURCE_OR_TARGET_FOLDER.RuleSourceFolder Then
+            If UseFolderForIcon = SynchronizationResult.SOURCE_OR_TARGET_FOLDER.SourceFolder Then
                 FolderForIcon = RuleSourceFolder
             Else
                 FolderForIcon = RuleTargetFolder

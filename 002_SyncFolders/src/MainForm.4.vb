@@ -299,7 +299,7 @@ Partial Public Class MainForm
         For Index = 0 To Rules.Items.Count - 1
             ' Clones keep the snapshot independent of later edits. Selection is copied from the
             ' live item, and Checked is rebuilt from sub-item 23, which must be exactly "true".
-            NewListViewItem = DirectCast(Rules.Items(Index).Clone(), ListViewItem)
+            NewListViewItem = CloneRule(Rules.Items(Index))
             NewListViewItem.Selected = Rules.Items(Index).Selected
             NewListViewItem.Checked = NewListViewItem.SubItems(23).Text = "true"
             ChangesToAdd.Rules.Add(NewListViewItem)
@@ -346,7 +346,7 @@ Partial Public Class MainForm
         Rules.Items.Clear()
         For Index = 0 To AllChanges(AllChangesActualPosition).Rules.Count - 1
             ' Clone again so edits to the restored list cannot alter the stored snapshot.
-            NewListViewItem = DirectCast(AllChanges(AllChangesActualPosition).Rules(Index).Clone(), ListViewItem)
+            NewListViewItem = CloneRule(AllChanges(AllChangesActualPosition).Rules(Index))
             NewListViewItem.Selected = AllChanges(AllChangesActualPosition).Rules(Index).Selected
             NewListViewItem.Checked = NewListViewItem.SubItems(23).Text = "true"
             Rules.Items.Add(NewListViewItem)

@@ -73,8 +73,8 @@ Partial Public Class MainForm
         For K = 0 To TabControl1.TabCount - 1
             MaximumTabSizeWidth = Math.Max(TextRenderer.MeasureText(TabControl1.TabPages(K).Text, TabControl1.TabPages(K).Font).Width, MaximumTabSizeWidth)
         Next
-        ' Every tab gets the width of the widest caption. Nothing converts to a height of 0.
-        TabControl1.ItemSize = New Size(MaximumTabSizeWidth, Nothing)
+        ' Every tab gets the width of the widest caption and keeps its height.
+        TabControl1.ItemSize = New Size(MaximumTabSizeWidth, TabControl1.ItemSize.Height)
         ' Align the status labels in the progress group
         LabelProgressMessage.Text = GetResourceString("LabelMessage")
         LabelProgressSpeed.Text = GetResourceString("LabelSpeed")
@@ -282,8 +282,8 @@ Partial Public Class MainForm
         ' Lowers the tab control so its tab headers end level with the tool strip's bottom. For
         ' example, 25 - 21 = 4. Max keeps Y at 0 or more when tabs are taller than the strip.
         TabControl1.Location = New System.Drawing.Point(HorizontalSpace, Max(ToolStripSettings.Height - HeightOfUnselectedTab, 0))
-        TabControl1.Width = SplitContainer1.Panel2.Width - 2 * HorizontalSpace
-        TabControl1.Height = SplitContainer1.Panel2.Height - HorizontalSpace - TabControl1.Location.Y
+        TabControl1.Width = SplitContainer1.Panel2.ClientSize.Width - 2 * HorizontalSpace
+        TabControl1.Height = SplitContainer1.Panel2.ClientSize.Height - HorizontalSpace - TabControl1.Location.Y
         TabControl1.Anchor = AnchorStyles.Left + AnchorStyles.Right + AnchorStyles.Bottom + AnchorStyles.Top
 
         ' Set the box in which we display all rules so that it is as high as possible; of course, we need to leave enough space for the buttons below

@@ -35,7 +35,7 @@ Partial Module SyncProcessing
         ' MirrorMovedFileName is a full path in the other tree. Its folder is made relative to the
         ' root of that tree: the target root when the current file is in the source, and the
         ' source root otherwise.
-        If CurrentFileInSourceOrTarget = SYNC_OR_TARGET_FOLDER.SourceFolder Then
+        If CurrentFileInSourceOrTarget = SynchronizationResult.SOURCE_OR_TARGET_FOLDER.SourceFolder Then
 
             ' Target folder to determine the destination folder of the move file to the target.
             RelativeMovedFolderName = ReadFolderData.GetRelativeName(SyncLibrary.GetPathFromFileOrFolderName(CurrentFileInfo.MirrorMovedFileName),
@@ -601,7 +601,7 @@ Partial Module SyncProcessing
                     ' Get the path with slash of the folder if the action is a real processing.
                     If SourceFolderInfo.NoActionDueToUserInteraction Then
 
-                        If SourceOrTargetFolder = SYNC_OR_TARGET_FOLDER.SourceFolder Then
+                        If SourceOrTargetFolder = SynchronizationResult.SOURCE_OR_TARGET_FOLDER.SourceFolder Then
                             ' Add the folder which is in error in the source folder with the removed name prefix.
                             AddEntryInCollection(SourceFolderInfo.PrimaryKey,
                                                  SourceFolderInfo.ShortNameSource,

@@ -581,7 +581,7 @@ Partial Module SyncProcessing
     ' SetMessageAndColorOfLastEntry later colours whatever entry was added last. The shown path is
     ' relative: Mid from root length + 2 skips the root and its backslash, so root "C:\Data" with
     ' folder "C:\Data\Docs" gives "Docs", and a folder equal to the root gives "".
-    If DeleteFromSourceOrTargetFolder = SOURCE_OR_TARGET_FOLDER.IsSourceFolder Then
+    If DeleteFromSourceOrTargetFolder = SOURCE_OR_TARGET_FOLDER.SourceFolder Then
       SourceFolder = DeleleteFromFolder
       TargetFolder = ""
       Action = SYNC_RESULT_ACTION.DeleteSourceFile

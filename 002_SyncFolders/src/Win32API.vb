@@ -102,6 +102,9 @@ Public Module Win32API
     <DllImport("kernel32", CharSet:=CharSet.Unicode, EntryPoint:="GetLongPathNameW", SetLastError:=True)>
     Public Function GetLongPathName(ByVal lpszShortPath As String, ByVal lpszLongPath As StringBuilder, ByVal cchBuffer As Integer) As Integer
     End Function
+    <DllImport("kernel32")>
+    Public Function SetThreadExecutionState(ByVal esFlags As UInteger) As UInteger
+    End Function
 
     <DllImport("user32", CharSet:=CharSet.Unicode, EntryPoint:="SendMessageW")>
     Public Function SendMessage(ByVal hWnd As IntPtr, ByVal wMsg As Integer, ByVal wParam As IntPtr, ByVal lParam As IntPtr) As IntPtr

@@ -87,6 +87,12 @@ Public Class ActionCollection
     End Get
   End Property
 
+  Default Public ReadOnly Property Item(ByVal index As Integer) As ExecAction
+    Get
+      Return Items(index)
+    End Get
+  End Property
+
   Public Sub Add(ByVal action As ExecAction)
     Items.Add(action)
   End Sub

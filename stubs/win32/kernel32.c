@@ -372,3 +372,10 @@ DWORD GetLongPathNameW(const WCHAR *lpszShortPath, WCHAR *lpszLongPath, DWORD cc
 {
     return same_path(lpszShortPath, lpszLongPath, cchBuffer);
 }
+
+/* There is no power management to tell: the previous state is answered as ES_CONTINUOUS. */
+DWORD SetThreadExecutionState(DWORD esFlags)
+{
+    (void)esFlags;
+    return 0x80000000u;
+}
