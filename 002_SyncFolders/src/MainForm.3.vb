@@ -1,4 +1,5 @@
 Imports System.Globalization
+Imports SyncFolders.General.GeneralLibrary
 Imports SyncFolders.General
 
 Partial Public Class MainForm

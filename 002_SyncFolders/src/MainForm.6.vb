@@ -1,4 +1,5 @@
 Imports System.IO
+Imports SyncFolders.General.GeneralLibrary
 
 Partial Public Class MainForm
     Inherits System.Windows.Forms.Form
@@ -310,17 +311,6 @@ Partial Public Class MainForm
             If Column.ForeColor <> Color.Transparent Then Column.ForeColor = RuleForeColor
         Next
     End Sub
-
-    ''' <summary>
-    ''' A colour as "#RRGGBB", the form of the columns RuleBackColor and RuleForeColor.
-    ''' </summary>
-    Private Function ColorToHex(ByVal Value As Color) As String
-        Return "#" & Value.R.ToString("X2") & Value.G.ToString("X2") & Value.B.ToString("X2")
-    End Function
-
-    Private Function HexToColor(ByVal Hex As String) As Color
-        Return ColorTranslator.FromHtml(Hex)
-    End Function
 
     Private Function YesNo(ByVal Value As Boolean) As String
         If Value Then Return "Yes"
