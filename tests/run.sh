@@ -5,7 +5,7 @@ set -euo pipefail
 cd "$(dirname "$0")/.."
 if [ -f stubs/win32/Makefile ]; then make -s -C stubs/win32; fi
 dotnet build SyncFolders.slnx -nologo -v q
-export MONO_IOMAP=all LD_LIBRARY_PATH="$PWD/stubs/win32/lib${LD_LIBRARY_PATH:+:$LD_LIBRARY_PATH}"
+export PATH="$PWD/stubs/win32/bin:$PATH" MONO_IOMAP=all LD_LIBRARY_PATH="$PWD/stubs/win32/lib${LD_LIBRARY_PATH:+:$LD_LIBRARY_PATH}"
 runner=~/.nuget/packages/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe
 status=0
 xvfb-run -a mono "$runner" tests/SyncFolders.Tests/bin/Debug/net48/SyncFolders.Tests.dll -xml tests/results.xml -noshadow || status=$?

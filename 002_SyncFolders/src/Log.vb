@@ -5,7 +5,7 @@ Imports System.IO
 ''' </summary>
 Public Class Log
 
-    Private Shared LogFile As String = FolderWithSlash(Environment.GetFolderPath(Environment.SpecialFolder.Desktop)) & "SF Log.txt"
+    Private Shared LogFile As String = FolderWithSlash(Environment.GetFolderPath(Environment.SpecialFolder.Desktop)) & "SyncFolders_Detailed_Log_File.log"
 
     Private Shared mLoggingEnabled As Boolean = False
 
