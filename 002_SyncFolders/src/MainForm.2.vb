@@ -56,6 +56,9 @@ Partial Public Class MainForm
       If Not (Me.IsHandleCreated) Then
         Me.CreateHandle()
       End If
+      ' Mono fires a thread's timers only once its main form is loaded, which OnCreateControl does;
+      ' on Windows the call loads no form that was never made visible.
+      If value Then Me.OnCreateControl()
       MyBase.SetVisibleCore(False)
     Else
       MyBase.SetVisibleCore(value)

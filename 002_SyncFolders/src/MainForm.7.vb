@@ -6,7 +6,9 @@ Partial Public Class MainForm
     ''' <summary>
     ''' Reads the command line: a rules file to open, and /scan or /synchronize to start on it at
     ''' once (StartMode). Without a rules file the most recent one is opened, except in background
-    ''' processing. The undo list then starts from the rules that are shown.
+    ''' processing. The undo list then starts from the rules that are shown. A background run has
+    ''' nobody to show a message to: a rules file that does not exist is an error of the run, and
+    ''' goes into the log.
     ''' </summary>
     Private Sub ReadCommandLineAndStartupActions()
         Dim RulesFileName As String = ""
@@ -19,13 +21,33 @@ Partial Public Class MainForm
                 Case Else : RulesFileName = Argument
             End Select
         Next
-        If RulesFileName > "" Then
+        If RulesFileName > "" AndAlso pCurrentOptions.BackGroundProcessing AndAlso Not FileExists(ExpandFileOrPath(RulesFileName)) Then
+            Dim Message As String = GetResourceString("Message0062", RulesFileName)
+            AddErrorMessage("", Message)
+            WriteInFrontOfLogFile(Message)
+        ElseIf RulesFileName > "" Then
             OpenRulesFile(RulesFileName, False, Not pCurrentOptions.BackGroundProcessing, False, AnyRuleImported)
         ElseIf Not pCurrentOptions.BackGroundProcessing AndAlso FileExists(pCurrentOptions.RecentFiles(1)) Then
             OpenRulesFile(pCurrentOptions.RecentFiles(1), False, False, False, AnyRuleImported)
         End If
         If AllChanges.Count = 0 Then AddRulesToChangeList(False)
         EnableDisableUndoRedoButtons()
+    End Sub
+
+    ''' <summary>
+    ''' Puts Message with the time in front of the log file, where the newest entries are, while
+    ''' logging is on. A log that cannot be written is left as it is.
+    ''' </summary>
+    Private Sub WriteInFrontOfLogFile(ByVal Message As String)
+        If pCurrentOptions.LoggingEnabled <> ActiveStatus.Enabled Then Exit Sub
+        Dim LogFileName As String = pCurrentOptions.FullFileNameLogFile
+        If pCurrentOptions.FullFileNameAlternativeLogFile > "" Then LogFileName = pCurrentOptions.FullFileNameAlternativeLogFile
+        Try
+            Dim OldLog As String = ""
+            If FileExists(LogFileName) Then OldLog = IO.File.ReadAllText(LogFileName)
+            IO.File.WriteAllText(LogFileName, Date.Now & vbTab & Message & vbCrLf & OldLog)
+        Catch ex As Exception
+        End Try
     End Sub
 
     ''' <summary>
