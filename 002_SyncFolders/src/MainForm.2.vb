@@ -166,6 +166,7 @@ Partial Public Class MainForm
     CurrentlyStartingForm = False
 
     PrevPanel2Width = SplitContainer2.Panel2.Width
+    CheckIfScheduledTaskExists()
   End Sub
 
 #End Region

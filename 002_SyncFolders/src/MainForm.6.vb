@@ -72,6 +72,7 @@ Partial Public Class MainForm
             AddRulesToChangeList(False)
             EnableDisableUndoRedoButtons()
         End If
+        CheckIfScheduledTaskExists()
     End Sub
 
     ''' <summary>

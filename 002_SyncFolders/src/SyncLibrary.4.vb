@@ -23,12 +23,13 @@ Partial Module SyncLibrary
 
     ''' <summary>
     ''' For the borderless dialogs: the header picture box gets the banner gradient with the header
-    ''' label on it in white, and the left, right and bottom edge of the form get a thin border in
-    ''' the banner's colour.
+    ''' label on it in white, showing the form's title, and the left, right and bottom edge of the
+    ''' form get a thin border in the banner's colour.
     ''' </summary>
     Public Sub SetBannerHeaderAndCreateBorders(ByVal Frm As Form, ByVal Header As PictureBox, ByVal HeaderLabel As Label)
         MakeBannerPictureBoxGradient(Header)
         HeaderLabel.Parent = Header
+        HeaderLabel.Text = Frm.Text
         HeaderLabel.BackColor = Color.Transparent
         HeaderLabel.ForeColor = Color.White
         For Each Side As DockStyle In {DockStyle.Left, DockStyle.Right, DockStyle.Bottom}
