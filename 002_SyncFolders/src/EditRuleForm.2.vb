@@ -319,7 +319,7 @@ Partial Public Class EditRuleForm
                 ' Line breaks, "|" and ":" all separate entries here. They are joined back with "
                 ' | ", so "*.tmp", new line, "*.bak", new line gives "*.tmp | *.bak". If the
                 ' dialog is cancelled, the box keeps its old text.
-                Temp = EditFilterForm.TextBox1.Text.Split(New String() {vbCrLf, "|", ":"}, StringSplitOptions.RemoveEmptyEntries)
+                Temp = EditFilterForm.TextBox1.Text.Split(New String() {vbCrLf, vbLf, "|", ":"}, StringSplitOptions.RemoveEmptyEntries)
                 For i = 0 To Temp.Length - 1
                     If Trim(Temp(i)) > "" Then
                         If i > 0 Then TextBoxToChange.Text = TextBoxToChange.Text + " | "

@@ -120,7 +120,7 @@ Public Class FolderFilterForm
 
             ' A line like "a|b" gives two entries, and a colon splits entries too. Empty pieces
             ' are dropped by RemoveEmptyEntries.
-            Delimiters = New String() {Chr(13) + Chr(10), "|", ":"}
+            Delimiters = New String() {Chr(13) + Chr(10), Chr(10), "|", ":"}
 
             StrArr = TextBoxExcludeFolders.Text.Split(Delimiters, StringSplitOptions.RemoveEmptyEntries)
 

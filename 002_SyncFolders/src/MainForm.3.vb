@@ -86,7 +86,7 @@ Partial Public Class MainForm
                 ReadString = Trim(TempRead.ReadLine())
 
                 'Scan the first part of the rule file for the general options
-                Rules.UseItemBackColorsOfSyncFolders = True
+                If Not ImportingRules Then Rules.UseItemBackColorsOfSyncFolders = True
                 ' General options end at the first blank line or at the NumberOfRules line. They
                 ' are applied only when opening, never when importing.
                 Do While Len(ReadString) > 0 AndAlso Not (ReadString.StartsWith("NumberOfRules"))

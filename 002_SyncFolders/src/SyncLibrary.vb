@@ -20,18 +20,18 @@ Partial Module SyncLibrary
 #Region "Paths"
 
     ''' <summary>
-    ''' Returns the folder with one trailing backslash.
+    ''' Returns the folder with one trailing backslash; a trailing slash counts as one, as on Windows.
     ''' </summary>
     Public Function FolderWithSlash(ByVal Folder As String) As String
-        If Right(Folder, 1) = "\" Then Return Folder
+        If Right(Folder, 1) = "\" OrElse Right(Folder, 1) = "/" Then Return Folder
         Return Folder & "\"
     End Function
 
     ''' <summary>
-    ''' Returns the folder without its trailing backslash.
+    ''' Returns the folder without its trailing backslash or slash.
     ''' </summary>
     Public Function FolderWithoutSlash(ByVal Folder As String) As String
-        If Right(Folder, 1) = "\" Then Return Left(Folder, Len(Folder) - 1)
+        If Right(Folder, 1) = "\" OrElse Right(Folder, 1) = "/" Then Return Left(Folder, Len(Folder) - 1)
         Return Folder
     End Function
 
