@@ -243,7 +243,12 @@ Partial Module SyncProcessing
                     End If
                 End If
             ElseIf CurrentRule.DeleteFilesAction = DELETE_FILES_ACTION.DeleteTimeStampedFilesToFolder Then
-
+                ' The history folder itself may not exist yet, as the default one in the target folder.
+                If Not FolderExists(CurrentRule.HistoryFolder, False, Nothing) AndAlso Not CreateFolder(CurrentRule.HistoryFolder, ErrorMessage, 0) Then
+                    ErrorMessage = GetResourceString("Message0101", CurrentRule.HistoryFolder, MessageWithoutDot(ErrorMessage), Nothing)
+                    FileHasErrors = True
+                    LogSpecial(MessageWithDot(ErrorMessage))
+                End If
             End If
 
             ' The file is to be copied or moved to history if no errors were found in handling a new subdirectory of the time stamped history folder.
