@@ -89,7 +89,7 @@ Module SyncOptions
         Public Property ColumnHeaderWidthFilesForm_FileSizeTarget As Int32 = 80
         Public Property ColumnHeaderWidthFilesForm_FileDateTarget As Int32 = 120
         Public Property ColumnHeaderWidthFilesForm_Result As Int32 = 200
-        Public Property ColumnHeaderWidthFilesForm_RuleNumber As Int32 = -1
+        Public Property ColumnHeaderWidthFilesForm_RuleNumber As Int32 = 45
 
     End Class
 
