@@ -15,12 +15,6 @@ Public Class TaskService
     End Get
   End Property
 
-  Public ReadOnly Property AllTasks() As IEnumerable(Of Task)
-    Get
-      Return mRootFolder.Tasks
-    End Get
-  End Property
-
   ''' <summary>
   ''' A new, unregistered definition with the scheduler's defaults.
   ''' </summary>
