@@ -67,7 +67,7 @@ Public Class FindFilesFoldersForm
     Private Function SearchFolder(ByVal Folder As String) As Boolean
         Dim Entries() As FileSystemInfo
         Try
-            Entries = New DirectoryInfo(Folder).GetFileSystemInfos()
+            Entries = New DirectoryInfo(FolderWithSlash(Folder)).GetFileSystemInfos()
         Catch ex As Exception
             Return True
         End Try

@@ -159,10 +159,10 @@ Module ReadFolderData
         RootInfo.ShortNameTarget = FileOrFolderWithoutPath(Rule.TargetFolder)
         RootInfo.FullNameSource = Rule.SourceFolder
         RootInfo.FullNameTarget = Rule.TargetFolder
-        RootInfo.FolderExistsInSource = Directory.Exists(Rule.SourceFolder)
-        RootInfo.FolderExistsInTarget = Directory.Exists(Rule.TargetFolder)
-        If RootInfo.FolderExistsInSource Then SetFolderDataOfOneSide(RootInfo, New DirectoryInfo(Rule.SourceFolder), True)
-        If RootInfo.FolderExistsInTarget Then SetFolderDataOfOneSide(RootInfo, New DirectoryInfo(Rule.TargetFolder), False)
+        RootInfo.FolderExistsInSource = Directory.Exists(FolderWithSlash(Rule.SourceFolder))
+        RootInfo.FolderExistsInTarget = Directory.Exists(FolderWithSlash(Rule.TargetFolder))
+        If RootInfo.FolderExistsInSource Then SetFolderDataOfOneSide(RootInfo, New DirectoryInfo(FolderWithSlash(Rule.SourceFolder)), True)
+        If RootInfo.FolderExistsInTarget Then SetFolderDataOfOneSide(RootInfo, New DirectoryInfo(FolderWithSlash(Rule.TargetFolder)), False)
         SetFolderDataFromSyncDatabase(RootInfo)
 
         Tree.Nodes.Clear()
@@ -224,7 +224,7 @@ Module ReadFolderData
         Dim Entries() As FileSystemInfo
 
         Try
-            Entries = New DirectoryInfo(IIf(IsSource, FolderInfo.FullNameSource, FolderInfo.FullNameTarget)).GetFileSystemInfos()
+            Entries = New DirectoryInfo(FolderWithSlash(IIf(IsSource, FolderInfo.FullNameSource, FolderInfo.FullNameTarget))).GetFileSystemInfos()
         Catch ex As Exception
             SyncProcessing.AddErrorMessage(ReadRule.RuleNumber, GetResourceString("Message0054", MessageWithoutDot(ex.Message)))
             Exit Sub
@@ -544,10 +544,14 @@ Module ReadFolderData
     End Function
 
     ''' <summary>
-    ''' True if the folder holds neither files nor folders.
+    ''' True if the folder holds neither files nor folders; False if it cannot be read.
     ''' </summary>
     Public Function FolderIsEmpty(ByVal Folder As String) As Boolean
-        Return Not Directory.EnumerateFileSystemEntries(FolderWithSlash(Folder)).Any()
+        Try
+            Return Not Directory.EnumerateFileSystemEntries(FolderWithSlash(Folder)).Any()
+        Catch ex As Exception
+            Return False
+        End Try
     End Function
 
     ''' <summary>

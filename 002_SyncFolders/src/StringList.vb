@@ -1,23 +1,11 @@
 ''' <summary>
-''' A list of strings. A sorted list keeps Add in order without regard to case and holds each
-''' string once, as StringArrayListContains searches it.
+''' A list of strings, as FolderFilterForm and FolderTreeForm keep their folders. They make it with
+''' New StringList(False), an unsorted list, the only kind the program asks for.
 ''' </summary>
 Public Class StringList
     Inherits List(Of String)
 
-    Private ReadOnly mSorted As Boolean
-
     Public Sub New(ByVal Sorted As Boolean)
-        mSorted = Sorted
-    End Sub
-
-    Public Shadows Sub Add(ByVal Value As String)
-        Dim Index As Integer
-        If Not mSorted Then
-            MyBase.Add(Value)
-        ElseIf Not StringArrayListContains(Me, True, Value, Index) Then
-            Insert(Index, Value)
-        End If
     End Sub
 
 End Class

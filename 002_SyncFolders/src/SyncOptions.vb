@@ -63,7 +63,7 @@ Module SyncOptions
         Public Property WebAddressDonate As String = "http://127.0.0.1:8000/donate.html"
         Public Property MailAddress As String = "syncfolders@localhost"
 
-        ' Windows: a height of 0 means no saved layout, a RuleNumber width of -1 no saved widths
+        ' Windows: a height of 0 means no saved layout
         Public Property MainFormTop As Int32 = 0
         Public Property MainFormLeft As Int32 = 0
         Public Property MainFormWidth As Int32 = 0

@@ -8,11 +8,6 @@ Partial Module SyncProcessing
     Private Const ProgressReportInterval As Integer = 200
 
     Private ProgressReportStopWatch As Stopwatch
-    ''' <summary>
-    ''' True while the first entry of CurrentProgressStatistics.ListViewItemArray is the last entry
-    ''' of the previous report, kept there so that its later message and colour are reported too.
-    ''' </summary>
-    Private FirstEntryHasBeenReported As Boolean
 
     ''' <summary>
     ''' The lists of errors and conflicts exist before the first run, as the windows read them.
@@ -39,7 +34,6 @@ Partial Module SyncProcessing
         CurrentChangedFileActions = ChangedFileActions
         ProcessingStartTime = Date.Now
         CurrentProgressStatistics.ListViewItemArray = New List(Of LISTVIEW_ITEM_INFORMATION)
-        FirstEntryHasBeenReported = False
         ProcessingResultMessageCurrentItem = ""
         StatusBarText = ""
         CopyOrMoveFileProgressPercentage = 0
@@ -125,8 +119,7 @@ Partial Module SyncProcessing
     ''' Reports the entries added since the last report and the totals to the worker's
     ''' ProgressChanged. Without Force a report is left out when the last one is less than
     ''' ProgressReportInterval old. The first entry of a report is the last one of the report
-    ''' before, for its later message and colour; a report without new entries has the statistics
-    ''' only.
+    ''' before, so that its later message and colour reach the window.
     ''' </summary>
     Friend Sub ReportProgressAllInformation(ByVal Force As Boolean)
         Dim Progress As PROGRESS_INFORMATION
@@ -136,16 +129,13 @@ Partial Module SyncProcessing
         ProgressReportStopWatch.Restart()
 
         Progress = GetProgressStatistics()
-        Progress.ReportStatisticsOnly = Entries.Count = 0 Or (Entries.Count = 1 And FirstEntryHasBeenReported)
+        Progress.ReportStatisticsOnly = Entries.Count = 0
         If Entries.Count > 0 Then
             Progress.StatisticsLastReportedItem = Entries(Entries.Count - 1)
             KeyOfLastProcessedListViewItem = Progress.StatisticsLastReportedItem.PrimaryKey
             Progress.StatisticsKeyOfItemCurrentlyBeingProcessed = KeyOfLastProcessedListViewItem
-        End If
-        If Not Progress.ReportStatisticsOnly Then
             Progress.ListViewItemArray = Entries
             CurrentProgressStatistics.ListViewItemArray = New List(Of LISTVIEW_ITEM_INFORMATION) From {Entries(Entries.Count - 1)}
-            FirstEntryHasBeenReported = True
         End If
 
         CurrentWorker.ReportProgress(0, Progress)
