@@ -30,17 +30,18 @@ Partial Public Class MainForm
     End Using
   End Sub
 
-  ''' <summary>
-  ''' As in CopyTempLogFileToSyncFoldersLogFile, an alternative log file takes the place of the
-  ''' standard one.
-  ''' </summary>
   Private Sub ViewLogFileToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ViewLogFileToolStripMenuItem.Click
-    Dim FullFileNameLogFile As String = pCurrentOptions.FullFileNameLogFile
-    If pCurrentOptions.FullFileNameAlternativeLogFile > "" Then
-      FullFileNameLogFile = pCurrentOptions.FullFileNameAlternativeLogFile
-    End If
-    Win32API.ShellExecute(Me.Handle, "open", FullFileNameLogFile, "", "", 1)
+    Win32API.ShellExecute(Me.Handle, "open", CurrentLogFileName(), "", "", 1)
   End Sub
+
+  ''' <summary>
+  ''' The log file that a run writes: as in CopyTempLogFileToSyncFoldersLogFile, the alternative
+  ''' one when the options name it.
+  ''' </summary>
+  Private Function CurrentLogFileName() As String
+    If pCurrentOptions.FullFileNameAlternativeLogFile > "" Then Return pCurrentOptions.FullFileNameAlternativeLogFile
+    Return pCurrentOptions.FullFileNameLogFile
+  End Function
 
   Private Sub RecycleBinToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles RecycleBinToolStripMenuItem.Click
     Win32API.ShellExecute(Me.Handle, "open", "shell:RecycleBinFolder", "", "", 1)

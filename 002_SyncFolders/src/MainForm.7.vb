@@ -40,8 +40,7 @@ Partial Public Class MainForm
     ''' </summary>
     Private Sub WriteInFrontOfLogFile(ByVal Message As String)
         If pCurrentOptions.LoggingEnabled <> ActiveStatus.Enabled Then Exit Sub
-        Dim LogFileName As String = pCurrentOptions.FullFileNameLogFile
-        If pCurrentOptions.FullFileNameAlternativeLogFile > "" Then LogFileName = pCurrentOptions.FullFileNameAlternativeLogFile
+        Dim LogFileName As String = CurrentLogFileName()
         Try
             Dim OldLog As String = ""
             If FileExists(LogFileName) Then OldLog = IO.File.ReadAllText(LogFileName)
