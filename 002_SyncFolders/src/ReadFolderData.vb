@@ -381,7 +381,7 @@ Module ReadFolderData
         If Not AttributesAreIncluded(Attributes, ReadRule.FilterIncludeSystem, ReadRule.FilterIncludeHidden, ReadRule.FilterIncludeReadOnly, ReadRule.IncludeNTFSJunctions) Then Return False
         If SubfoldersThatAreExcluded.Exists(Function(Pattern) Pattern.Match(RelativeFolderName)) Then Return False
         If ReadRule.FilterFoldersMaximumDateActive AndAlso
-           Date.FromFileTimeUtc((CLng(CreationTime.dwHighDateTime) << 32) Or (CLng(CreationTime.dwLowDateTime) And &HFFFFFFFFL)) >= ReadRule.FilterFoldersMaximumDate.ToUniversalTime Then Return False
+           Date.FromFileTimeUtc(FileTimeTicks(CreationTime)) >= ReadRule.FilterFoldersMaximumDate.ToUniversalTime Then Return False
         Return True
 
     End Function

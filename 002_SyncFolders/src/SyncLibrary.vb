@@ -468,7 +468,7 @@ Partial Module SyncLibrary
         Return Math.Abs(DifferenceInTicks) <= CLng(pCurrentOptions.TimeThreshold) * TimeSpan.TicksPerSecond
     End Function
 
-    Private Function FileTimeTicks(ByVal Time As Win32API.FILETIME) As Long
+    Friend Function FileTimeTicks(ByVal Time As Win32API.FILETIME) As Long
         Return (CLng(Time.dwHighDateTime) << 32) Or (CLng(Time.dwLowDateTime) And &HFFFFFFFFL)
     End Function
 
