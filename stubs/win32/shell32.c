@@ -1,7 +1,7 @@
 /* shell32.c: stand-in for the shell32 functions that Win32API.vb declares, built as
    libshell32.so. ShellExecute hands a file or address to xdg-open where it is installed (else it
-   writes the request to standard error); SHFileOperation deletes, to the freedesktop trash when
-   FOF_ALLOWUNDO is set. */
+   writes the request to standard error), and takes shell:RecycleBinFolder as the freedesktop
+   trash folder; SHFileOperation deletes, to that trash when FOF_ALLOWUNDO is set. */
 #include "win32.h"
 #include <fcntl.h>
 #include <ftw.h>
@@ -37,6 +37,14 @@ static int on_path(const char *program)
     return found;
 }
 
+/* ~/.local/share/Trash, or $XDG_DATA_HOME/Trash. */
+static void trash_folder(char *trash, size_t size)
+{
+    const char *data = getenv("XDG_DATA_HOME");
+    if (data && *data) snprintf(trash, size, "%s/Trash", data);
+    else snprintf(trash, size, "%s/.local/share/Trash", getenv("HOME") ? getenv("HOME") : "");
+}
+
 /* Returns 42, as Windows returns a value above 32 for success. */
 intptr_t ShellExecuteW(void *hwnd, const WCHAR *lpOperation, const WCHAR *lpFile,
                        const WCHAR *lpParameters, const WCHAR *lpDirectory, int nShowCmd)
@@ -45,6 +53,10 @@ intptr_t ShellExecuteW(void *hwnd, const WCHAR *lpOperation, const WCHAR *lpFile
     if (file && !strstr(file, ":/") && strncmp(file, "mailto:", 7)) {
         free(file);
         file = plain_path(lpFile);
+    }
+    if (file && !strcmp(file, "shell:RecycleBinFolder")) {
+        file = realloc(file, PATH_MAX);
+        trash_folder(file, PATH_MAX);
     }
     if (file && on_path("xdg-open")) {
         /* Detached through a second fork, so nothing is left to wait for. */
@@ -86,10 +98,9 @@ static void url_escape(FILE *f, const char *s)
 static int move_to_trash(const char *path)
 {
     char trash[PATH_MAX], info[PATH_MAX], target[PATH_MAX], full[PATH_MAX], date[32];
-    const char *data = getenv("XDG_DATA_HOME"), *name = strrchr(path, '/');
+    const char *name = strrchr(path, '/');
     name = name ? name + 1 : path;
-    if (data && *data) snprintf(trash, sizeof trash, "%s/Trash", data);
-    else snprintf(trash, sizeof trash, "%s/.local/share/Trash", getenv("HOME") ? getenv("HOME") : "");
+    trash_folder(trash, sizeof trash);
     if (!realpath(path, full)) return -1;
     /* The trash folders, parents first. */
     snprintf(info, sizeof info, "%s/files", trash);

@@ -97,21 +97,24 @@ Public Class ScanAndSynchronizeTests
     End Sub
 
     ''' <summary>
-    ''' A run leaves out a subfolder that the rule excludes, and the history folder of time-stamped
-    ''' files is made when it is not there yet.
+    ''' A run leaves out a subfolder that the rule excludes, the history folder of time-stamped
+    ''' files is made when it is not there yet, and the rule's commands run before and after it.
     ''' </summary>
     <Fact>
-    Public Sub ExcludedSubfolderIsLeftAloneAndOverwrittenFileGetsATimeStampInHistory()
+    Public Sub ExcludedSubfolderIsLeftAloneOverwrittenFileGetsATimeStampInHistoryAndCommandsRunAround()
         Put("b/src/a.txt", "a1", 1)
         Put("b/tgt/a.txt", "a0")
         Put("b/src/excl/new.txt", "n")
         Put("b/tgt/excl/old.txt", "o")
         OpenRules("004|Backup|b/src|b/tgt|FilterFoldersSkipSubfoldersActive" & Separator & "Yes;FilterExcludeThisFolder" & Separator & "\excl;" &
-                  "DeleteFilesToTimeStampedFolder" & Separator & "No;DeleteTimeStampedFilesToFolder" & Separator & "Yes")
+                  "DeleteFilesToTimeStampedFolder" & Separator & "No;DeleteTimeStampedFilesToFolder" & Separator & "Yes;WaitUntilCommandIsReady" & Separator & "Yes;" &
+                  "CommandBeforeSynchronization" & Separator & "cat " & Root & "/b/tgt/a.txt > " & Root & "/before.txt;" &
+                  "CommandAfterSynchronization" & Separator & "cat " & Root & "/b/tgt/a.txt > " & Root & "/after.txt")
         Run(False)
         Assert.Equal({"004 a.txt: " & Said(SYNC_RESULT_ACTION.SyncFileFromSourceToTarget, False)}, Rows())
         Assert.Equal({"old.txt"}, Directory.GetFiles(Path.Combine(Root, "b/tgt/excl")).Select(Function(Name) Path.GetFileName(Name)))
         Assert.Equal("a0", File.ReadAllText(Directory.GetFiles(Path.Combine(Root, "b/tgt/History"), "a (*).txt").Single))
+        Assert.Equal({"a0", "a1"}, {File.ReadAllText(Path.Combine(Root, "before.txt")), File.ReadAllText(Path.Combine(Root, "after.txt"))})
     End Sub
 
     ''' <summary>
