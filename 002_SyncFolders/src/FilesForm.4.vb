@@ -104,11 +104,7 @@ Partial Public Class FilesForm
                 NewItem = New System.Windows.Forms.ListViewItem()
                 ' The clone is stored, so the collection holds its own items rather than the ones
                 ' owned by the rules view.
-                NewItem = iRulesView.Items(Control).Clone
-                ' Mono's Clone leaves out the Tag of the sub-items, which holds the rule's folder lists.
-                For Index As Integer = 0 To NewItem.SubItems.Count - 1
-                    NewItem.SubItems(Index).Tag = iRulesView.Items(Control).SubItems(Index).Tag
-                Next
+                NewItem = MainForm.CloneRule(iRulesView.Items(Control))
                 Added = False
                 For Find = 1 To RulesCollection.Count
                     SearchItem = CType(RulesCollection.Item(Find), System.Windows.Forms.ListViewItem)

@@ -282,12 +282,13 @@ Partial Public Class MainForm
     End Function
 
     ''' <summary>
-    ''' A copy of a row of the rules list, as the undo list keeps it. ListViewItem.Clone of Mono
-    ''' leaves out the Tag of the sub-items (the folder lists), and its copies are not drawn once
-    ''' they are back in the list.
+    ''' A copy of a row of the rules list, as the undo list and a run keep it. ListViewItem.Clone of
+    ''' Mono leaves out the Tag of the sub-items (the folder lists), and its copies are not drawn
+    ''' once they are back in the list.
     ''' </summary>
-    Private Function CloneRule(ByVal Rule As ListViewItem) As ListViewItem
+    Friend Function CloneRule(ByVal Rule As ListViewItem) As ListViewItem
         Dim Copy As New ListViewItem(Rule.Text)
+        Copy.Checked = Rule.Checked
         Copy.UseItemStyleForSubItems = Rule.UseItemStyleForSubItems
         Copy.ForeColor = Rule.ForeColor
         Copy.BackColor = Rule.BackColor

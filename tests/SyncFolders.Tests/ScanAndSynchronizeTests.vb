@@ -1,5 +1,3 @@
-Imports System.Reflection
-Imports System.Threading
 Imports System.Windows.Forms
 Imports SyncFolders.SynchronizationResult
 
@@ -163,23 +161,15 @@ Public Class ScanAndSynchronizeTests
             Lines.Add("RuleEnd")
         Next
         File.WriteAllLines(RulesFile, Lines)
-        CallMain("OpenRulesFile", RulesFile, False, False, True, False)
+        CallPrivate(Main, "OpenRulesFile", RulesFile, False, False, True, False)
     End Sub
-
-    Private Function CallMain(Name As String, ParamArray Arguments As Object()) As Object
-        Return GetType(MainForm).GetMethod(Name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Main, Arguments)
-    End Function
 
     ''' <summary>
     ''' Clicks Scan (Scanning) or Synchronize on the main window and waits for the end of the run.
     ''' </summary>
     Private Sub Run(Scanning As Boolean)
-        CallMain("StartProcessing", Scanning)
-        Dim Watch As Stopwatch = Stopwatch.StartNew
-        Do While SyncLibrary.pCurrentlyProcessing And Watch.Elapsed.TotalSeconds < 60
-            Application.DoEvents()
-            Thread.Sleep(5)
-        Loop
+        CallPrivate(Main, "StartProcessing", Scanning)
+        WaitUntil(Function() Not SyncLibrary.pCurrentlyProcessing)
     End Sub
 
     ''' <summary>

@@ -1,4 +1,3 @@
-Imports System.Reflection
 Imports System.Windows.Forms
 Imports Microsoft.Win32.TaskScheduler
 
@@ -71,65 +70,3 @@ Public Class ScheduledTasksTests
     End Function
 
 End Class
-
-''' <summary>
-''' Drives the program's windows in the tests: message boxes are answered, workers awaited.
-''' </summary>
-Friend Module FormsDriver
-
-    ''' <summary>
-    ''' Runs the action, answering each message box it shows with Reply; returns their texts.
-    ''' </summary>
-    Friend Function Answered(ByVal Action As Action, Optional ByVal Reply As DialogResult = DialogResult.Yes) As List(Of String)
-        Dim Texts As New List(Of String)
-        UseFormsContext()
-        Using Ticker As New Timer With {.Interval = 50}
-            AddHandler Ticker.Tick, Sub()
-                                        For Each Box As Form In Application.OpenForms.Cast(Of Form).Where(Function(F) F.GetType.Name = "MessageBoxForm").ToArray
-                                            Texts.Add(CStr(Box.GetType.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Box)))
-                                            Box.DialogResult = Reply
-                                        Next
-                                    End Sub
-            Ticker.Start()
-            Action()
-        End Using
-        Return Texts
-    End Function
-
-    ''' <summary>
-    ''' Lets the windows work (workers report back through them) until the condition holds; False after 10 s.
-    ''' </summary>
-    Friend Function WaitUntil(ByVal Condition As Func(Of Boolean)) As Boolean
-        UseFormsContext()
-        Dim Watch As Stopwatch = Stopwatch.StartNew
-        Do Until Condition()
-            If Watch.ElapsedMilliseconds > 10000 Then Return False
-            Application.DoEvents()
-            Threading.Thread.Sleep(10)
-        Loop
-        Return True
-    End Function
-
-    ''' <summary>
-    ''' The program's main window (My.Forms.MainForm), made once; a test run's own arguments make it
-    ''' report a missing rules file, which is answered.
-    ''' </summary>
-    Friend Function TheMainForm() As MainForm
-        Dim Forms As Object = GetType(MainForm).Assembly.GetType("SyncFolders.My.MyProject").GetProperty("Forms", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
-        Dim Main As MainForm = Nothing
-        Answered(Sub() Main = CType(Forms.MainForm, MainForm))
-        Return Main
-    End Function
-
-    ''' <summary>
-    ''' Workers started on this thread report back through its windows' message loop.
-    ''' </summary>
-    Private Sub UseFormsContext()
-        If Not TypeOf Threading.SynchronizationContext.Current Is WindowsFormsSynchronizationContext Then Threading.SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext)
-    End Sub
-
-    Friend Function CallPrivate(ByVal Target As Object, ByVal Name As String, ParamArray Arguments() As Object) As Object
-        Return Target.GetType.GetMethod(Name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Target, Arguments)
-    End Function
-
-End Module
