@@ -117,14 +117,17 @@ namespace SyncFolders.General
 			string serial = "";
 
 			try {
-				ManagementObjectSearcher win32Motherboard = new ManagementObjectSearcher("root\\CIMV2", Convert.ToString("SELECT * FROM Win32_BaseBoard "));
-
 				// The first board whose serial number is non-empty wins; any WMI failure returns
 				// an empty string.
-				foreach (ManagementObject queryObj in win32Motherboard.Get()) {
-					if (!string.IsNullOrEmpty(Conversions.ToString(queryObj["SerialNumber"]))) {
-						serial = queryObj["SerialNumber"].ToString();
-						break;
+				using (ManagementObjectSearcher win32Motherboard = new ManagementObjectSearcher("root\\CIMV2", Convert.ToString("SELECT * FROM Win32_BaseBoard ")))
+				using (ManagementObjectCollection boards = win32Motherboard.Get()) {
+					foreach (ManagementObject queryObj in boards) {
+						using (queryObj) {
+							if (!string.IsNullOrEmpty(Conversions.ToString(queryObj["SerialNumber"]))) {
+								serial = queryObj["SerialNumber"].ToString();
+								break;
+							}
+						}
 					}
 				}
 			} catch (Exception) {
@@ -139,13 +142,16 @@ namespace SyncFolders.General
 			string serial = "";
 
 			try {
-				ManagementObjectSearcher win32HardDisks = new ManagementObjectSearcher("root\\CIMV2", "SELECT * FROM Win32_DiskDrive ");
-
 				// The first disk in WMI enumeration order with a non-empty serial number is used.
-				foreach (ManagementObject queryObj in win32HardDisks.Get()) {
-					if (!string.IsNullOrEmpty(Conversions.ToString(queryObj["SerialNumber"]))) {
-						serial = queryObj["SerialNumber"].ToString();
-						break;
+				using (ManagementObjectSearcher win32HardDisks = new ManagementObjectSearcher("root\\CIMV2", "SELECT * FROM Win32_DiskDrive "))
+				using (ManagementObjectCollection disks = win32HardDisks.Get()) {
+					foreach (ManagementObject queryObj in disks) {
+						using (queryObj) {
+							if (!string.IsNullOrEmpty(Conversions.ToString(queryObj["SerialNumber"]))) {
+								serial = queryObj["SerialNumber"].ToString();
+								break;
+							}
+						}
 					}
 				}
 			} catch (Exception) {

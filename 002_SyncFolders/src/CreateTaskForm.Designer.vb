@@ -9,6 +9,7 @@ Partial Class CreateTaskForm
             If disposing AndAlso components IsNot Nothing Then
                 components.Dispose()
             End If
+            If disposing AndAlso CurrentTaskService IsNot Nothing Then CurrentTaskService.Dispose()
         Finally
             MyBase.Dispose(disposing)
         End Try

@@ -566,8 +566,8 @@ Public Class CreateTaskForm
 
     If WindowsXPOrLower() Then
       ' CInt rounds to the nearest even integer at .5, so 90 minutes shows as 2 hours. On XP the
-      ' unit is always hours.
-      ToDurationValue = CInt(FromTimeSpanDuration.TotalHours)
+      ' unit is always hours, kept within the control's range.
+      ToDurationValue = CInt(Min(Max(FromTimeSpanDuration.TotalHours, RepeatDuration.Minimum), RepeatDuration.Maximum))
       SelectedDurationTypeIndex = EnumTimeTypes.Hours
       Return
     End If

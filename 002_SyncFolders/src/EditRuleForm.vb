@@ -206,13 +206,11 @@ Partial Public Class EditRuleForm
             Exit Function
         End If
 
-        ' If the SyncPair (sourceFolder and targetfolder) are not yet added to the listbox, compare them to the existing folders
-        ' If the rule is to be modified, the user can change it to be the same as any other rule in which case it should give the error below.
-        If RuleIndex = -1 Then
-            If FolderPairAlreadyExists(SourceFolder.Text, TargetFolder.Text) Then
-                If MsgBoxEx(GetResourceString("Question0005"), vbYesNo + vbQuestion) = MsgBoxResult.No Then
-                    Exit Function
-                End If
+        ' The folder pair is compared to those of the other rules, for a new rule and for a rule
+        ' that is modified to be the same as any other rule.
+        If FolderPairAlreadyExists(SourceFolder.Text, TargetFolder.Text) Then
+            If MsgBoxEx(GetResourceString("Question0005"), vbYesNo + vbQuestion) = MsgBoxResult.No Then
+                Exit Function
             End If
         End If
 

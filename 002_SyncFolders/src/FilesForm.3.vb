@@ -166,9 +166,10 @@ Partial Public Class FilesForm
     End Sub
 
     Private Sub FilesForm_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
-        ' Closing never disposes this form. It is only hidden, so the list and its state survive
-        ' until it is shown again. The options are saved on every close.
-        e.Cancel = True
+        ' Closing by the user or the program never disposes this form. It is only hidden, so the
+        ' list and its state survive until it is shown again; the end of Windows or of the
+        ' application still closes it. The options are saved on every close.
+        e.Cancel = (e.CloseReason = CloseReason.UserClosing)
         FillOptions()
         Me.Hide()
         SyncOptions.pCurrentOptions.DetailsWindowIsVisible = False
@@ -235,6 +236,15 @@ Partial Public Class FilesForm
             ShowSpentSeconds = TimeSpentStopWatch.Elapsed.Seconds + 1
         Else
             ShowSpentSeconds = TimeSpentStopWatch.Elapsed.Seconds
+        End If
+        ' A second rounded up to 60 carries into the minutes, and so on into the hours.
+        If ShowSpentSeconds = 60 Then
+            ShowSpentSeconds = 0
+            ShowSpentMinutes += 1
+        End If
+        If ShowSpentMinutes = 60 Then
+            ShowSpentMinutes = 0
+            ShowSpentHours += 1
         End If
 
         ShowSpentHoursString = IIf(ShowSpentHours < 10, "0" & Format(ShowSpentHours), Format(ShowSpentHours))

@@ -55,9 +55,10 @@ Partial Public Class FilesForm
                             If CurrentSimulateOnly And Not pCurrentlyProcessing Then
                                 ' Both sync directions stay offered for a conflict where the file
                                 ' exists on both sides, or when the original action is NoAction or
-                                ' SyncFileFromTargetToSource.
+                                ' one of the two directions.
                                 If Not (SyncProcessing.ResultActionIsConflict(CurrentAction.OriginalSyncAction) And SourceFileExists And TargetFileExists) And
                                CurrentAction.OriginalSyncAction <> SynchronizationResult.SYNC_RESULT_ACTION.NoAction And
+                               CurrentAction.OriginalSyncAction <> SynchronizationResult.SYNC_RESULT_ACTION.SyncFileFromSourceToTarget And
                                CurrentAction.OriginalSyncAction <> SynchronizationResult.SYNC_RESULT_ACTION.SyncFileFromTargetToSource Then
                                     SyncFileFromSourceToTarget.Visible = False
                                     SyncFileFromTargetToSource.Visible = False

@@ -603,8 +603,9 @@ Partial Public Class FilesForm
                     SortText = Math.Round(CurrentResult.SourceFileDate.ToOADate, ColumnIndexRuleNumber)
                 End If
             Case 5 'Col_Sync_Action
-                ' Sorts by the enum's numeric value, not by its displayed text.
-                SortText = (CStr(CurrentResult.SyncAction))
+                ' Sorts by the enum's numeric value, not by its displayed text, right-aligned like
+                ' the lengths so that 2 comes before 10.
+                SortText = (CStr(CurrentResult.SyncAction)).PadLeft(32, " ")
             Case 6 ' "Col_Target_Relative_Name"
                 SortText = GetRelativeNameWithoutShortNameInListView(CurrentResult.RelativeNameWithoutShortName, CurrentResult.OriginalSyncAction, SynchronizationResult.SOURCE_OR_TARGET_FOLDER.TargetFolder)
                 SortText = SortText.PadRight(MaximumLengthFolderListView, " ") & CurrentResult.ShortName

@@ -100,6 +100,7 @@ Public Class FolderFilterForm
             Call FillTextBoxFromArray()
 
         End If
+        Frm.Dispose()
 
     End Sub
 

@@ -78,12 +78,13 @@ Public Class FolderTreeForm
         Dim SubfolderPath As String
         For i = 0 To AllUnCheckedFolders.Count - 1
             SubfolderPath = Trim(AllUnCheckedFolders.Item(i))
-            ' Source is tested before target, both without regard to case. Mid is 1-based, so the
+            ' Source is tested before target, both without regard to case and up to a separator, so
+            ' a sibling whose name extends the root's is not taken for it. Mid is 1-based, so the
             ' root prefix is dropped and the leading separator is kept. For example, root
             ' "C:\Data" and path "C:\Data\Music\Old" give "\Music\Old".
-            If SubfolderPath.ToLower.StartsWith(RuleSourceFolder.ToLower) Then
+            If FolderWithSlash(SubfolderPath).ToLower.StartsWith(FolderWithSlash(RuleSourceFolder).ToLower) Then
                 SubfolderPath = Mid(SubfolderPath, 1 + RuleSourceFolder.Length)
-            ElseIf SubfolderPath.ToLower.StartsWith(RuleTargetFolder.ToLower) Then
+            ElseIf FolderWithSlash(SubfolderPath).ToLower.StartsWith(FolderWithSlash(RuleTargetFolder).ToLower) Then
                 SubfolderPath = Mid(SubfolderPath, 1 + RuleTargetFolder.Length)
             Else 'Should never happen
                 ' An unchecked root also ends up here as an empty path. It is dropped by the next
@@ -219,7 +220,7 @@ Public Class FolderTreeForm
         For I = 0 To AllUnCheckedFolders.Count - 1
             NodeToExpand = FolderWithoutSlash(AllUnCheckedFolders(I).ToString.ToLower)
             If NodeToExpand > Node.FullPath _
-            AndAlso Mid(NodeToExpand.ToLower, 1, Len(Node.FullPath)) = Node.FullPath.ToLower Then
+            AndAlso NodeToExpand.StartsWith(FolderWithSlash(Node.FullPath).ToLower) Then
                 ' The parent of the unchecked folder is expanded, so the unchecked folder itself
                 ' becomes visible. With Node "c:\test" and entry "c:\test\a\rnd", the parent is
                 ' "c:\test\a". Taking it from position Len+2 (1-based, plus the separator) leaves
@@ -481,6 +482,7 @@ Public Class FolderTreeForm
                 Case 2
                     CheckBoxRenderer.DrawCheckBox(g, New Point(0, 1), Windows.Forms.VisualStyles.CheckBoxState.MixedNormal)
             End Select
+            g.Dispose()
             FolderTree.StateImageList.Images.Add(bm)
         Next
     End Sub

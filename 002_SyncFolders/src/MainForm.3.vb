@@ -634,8 +634,11 @@ Partial Public Class MainForm
                 ' stays False.
                 If iGiveErrorMessage Then MessageBoxEx.MsgBoxEx(GetResourceString("Message0020", iFileName, Nothing, Nothing), MsgBoxStyle.Critical, Nothing)
                 TempRead.Close()
+                If TempFileName > "" Then DeleteNamedFile(TempFileName)
             End If
         Catch ex As Exception
+            If Not IsNothing(TempRead) Then TempRead.Close()
+            If TempFileName > "" Then DeleteNamedFile(TempFileName)
             ' On an exception, a replacing open empties the list. An import keeps the rules it had
             ' already added.
             If Not ImportingRules Then

@@ -124,9 +124,10 @@ Partial Public Class MainForm
                 Next
 
             End If
-            LogUserActionForUndo = True
-            If BackgroundColorChanged Then HandleChangesDoneProperties()
         End If
+        LogUserActionForUndo = True
+        If BackgroundColorChanged Then HandleChangesDoneProperties()
+        TestingForm.Dispose()
     End Sub
 
     Private Sub CheckAllDownloadLocationsToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles CheckAllDownloadLocationsToolStripMenuItem.Click
@@ -177,7 +178,7 @@ Partial Public Class MainForm
         RadioButtonGoogleDrive.Location = New Point(9, 40)
         RadioButtonDropBox.Location = New Point(9, 65)
         Label1.Location = New Point(9, 100)
-        NumericUpDown1.Location = New Point(Label1.Location.X + Label1.Right + 10, Label1.Location.Y - 2)
+        NumericUpDown1.Location = New Point(Label1.Right + 10, Label1.Location.Y - 2)
         ' Right-aligned with the group box and 10 px below it. The group box auto-sizes to its
         ' contents.
         ButtonStartTest.Location = New Point(GroupBox1.Right - ButtonStartTest.Width, GroupBox1.Bottom + 10)
@@ -198,6 +199,7 @@ Partial Public Class MainForm
             End If
             Result = WebSiteOptionsForm.ShowDialog(Me)
         Loop
+        WebSiteOptionsForm.Dispose()
     End Sub
 
     Private Sub MainForm_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown, ToolStripRulesFile.KeyDown, ToolStripSettings.KeyDown, TabControl1.KeyDown, TabPage1.KeyDown, TabPage2.KeyDown

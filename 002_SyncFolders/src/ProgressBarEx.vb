@@ -86,28 +86,31 @@ Public Class ProgressBarEx
         Dim mProgressRect As Rectangle = New Rectangle
 
         If Not IsNothing(mBorderColor) Then
-            ControlPaint.DrawBorder(pe.Graphics, pe.ClipRectangle,
+            ControlPaint.DrawBorder(pe.Graphics, ClientRectangle,
                               mBorderColor, ButtonBorderStyle.Solid)
         End If
 
         If Not IsNothing(mProgressValue) Then
-            mProgressRect = pe.ClipRectangle
+            mProgressRect = ClientRectangle
             ' Inset by one pixel on each side so the fill stays inside the border drawn above.
             mProgressRect.X += 1
             mProgressRect.Y += 1
-            ' The fill is that share of the inner width, e.g. a clip width of 202 at 50 gives
+            ' The fill is that share of the inner width, e.g. a width of 202 at 50 gives
             ' 200 * 50 / 100 = 100 pixels.
             mProgressRect.Width = CInt((mProgressRect.Width - 2) * mProgressValue / 100)
             mProgressRect.Height -= 2
-            pe.Graphics.FillRectangle(New SolidBrush(mProgressColor), mProgressRect)
+            Using ProgressBrush As New SolidBrush(mProgressColor)
+                pe.Graphics.FillRectangle(ProgressBrush, mProgressRect)
+            End Using
         End If
 
         If mShowProgressText And Not IsNothing(mProgressValue) And Not IsNothing(mProgressTextFont) Then
-            Dim oStr As New StringFormat
-            oStr.Alignment = StringAlignment.Center
-            oStr.LineAlignment = StringAlignment.Center
-            ' Drawn after the fill and centred both ways over the whole area, e.g. "50%".
-            pe.Graphics.DrawString(mProgressValue.ToString & "%", mProgressTextFont, New SolidBrush(mProgressTextColor), pe.ClipRectangle, oStr)
+            Using oStr As New StringFormat, TextBrush As New SolidBrush(mProgressTextColor)
+                oStr.Alignment = StringAlignment.Center
+                oStr.LineAlignment = StringAlignment.Center
+                ' Drawn after the fill and centred both ways over the whole area, e.g. "50%".
+                pe.Graphics.DrawString(mProgressValue.ToString & "%", mProgressTextFont, TextBrush, ClientRectangle, oStr)
+            End Using
         End If
         ' Base painting runs last, so Paint handlers draw over the bar and text.
         MyBase.OnPaint(pe)

@@ -14,11 +14,11 @@ Module RegistryHandling
         ReadRegistryStringValue = True
         Try
             Dim RegHive As RegistryKey = SetParentKey(Hive)
-            Dim RegKey As RegistryKey = RegHive.OpenSubKey(Key)
-            ' A missing value still returns True. CStr turns non-string data into text, and a
-            ' failed conversion is caught as False.
-            ValueFromRegistry = CStr(RegKey.GetValue(ValueName))
-            RegKey.Close()
+            Using RegKey As RegistryKey = RegHive.OpenSubKey(Key)
+                ' A missing value still returns True. CStr turns non-string data into text, and a
+                ' failed conversion is caught as False.
+                ValueFromRegistry = CStr(RegKey.GetValue(ValueName))
+            End Using
             RegHive.Close()
         Catch ex As Exception
             ReadRegistryStringValue = False

@@ -181,14 +181,13 @@ Public Class SyncDatabase
 								End If
 							End If
 
-							' The decompressed copies are only needed for loading and are deleted
-							' whether or not an error occurred.
-							Call DeleteNamedFileWithRetry(SourceDatabaseDeCompressed, 30)
-							Call DeleteNamedFileWithRetry(TargetDatabaseDeCompressed, 30)
-
 						End If   ' If IsNothing(CurrentWorker) OrElse (CurrentWorker.CancellationPending = False)
 					End If   ' If IsNothing(CurrentWorker) OrElse (CurrentWorker.CancellationPending = False)
+					' The decompressed copies are only needed for loading and are deleted
+					' whether or not an error occurred or the work was cancelled.
+					Call DeleteNamedFileWithRetry(TargetDatabaseDeCompressed, 30)
 				End If   ' If IsNothing(CurrentWorker) OrElse (CurrentWorker.CancellationPending = False)
+				Call DeleteNamedFileWithRetry(SourceDatabaseDeCompressed, 30)
 			End If   ' If IsNothing(CurrentWorker) OrElse (CurrentWorker.CancellationPending = False)
 		End If   ' If IsNothing(CurrentWorker) OrElse (CurrentWorker.CancellationPending = False)
 	End Sub
@@ -1508,6 +1507,7 @@ Public Class SyncDatabase
 			Catch ex As Exception
 				' A number that does not convert, or any read error, fails the load and sets
 				' mErrorFound.
+				If swReader IsNot Nothing Then swReader.Close()
 				mErrorFound = True
 				mErrorMessage = GetResourceString("Message0180", MessageWithoutDot(ex.Message), Nothing, Nothing)
 				LoadDatabase = False
@@ -1626,8 +1626,8 @@ Public Class SyncDatabase
 	End Function
 	''' <summary>
 	''' Reads the "SyncDataGuid"/"SyncDataNumber" line pairs at the start of a decompressed record
-	''' into a list sorted by guid; for a repeated guid the first entry wins. Any error is swallowed
-	''' and the entries parsed so far are returned. A missing file or header gives an empty list.
+	''' into a list sorted by guid; for a repeated guid the first entry wins. Any error fails the
+	''' load as in LoadDatabase. A missing file or header gives an empty list.
 	''' </summary>
 	Private Function GetSyncNumbers(ByVal DatabaseNameDeCompressed As String) As List(Of SYNC_NUMBER_DATA)
 
@@ -1679,6 +1679,9 @@ Public Class SyncDatabase
 			swReader.Close()
 
 		Catch ex As Exception
+			If swReader IsNot Nothing Then swReader.Close()
+			mErrorFound = True
+			mErrorMessage = GetResourceString("Message0180", MessageWithoutDot(ex.Message), Nothing, Nothing)
 		End Try
 
 	End Function

@@ -678,9 +678,11 @@ Partial Module SyncProcessing
                                      SourceFolderInfo.ShortNameSource <> SourceFolderInfo.ShortNameTarget Then
 
                                 ' Rename the target folder case of the name of the source folder.
-                                SyncLibrary.RenameFolder(SourceFolderInfo.FullNameTarget,
+                                If Not SyncLibrary.RenameFolder(SourceFolderInfo.FullNameTarget,
                                                          SyncLibrary.FolderWithSlash(SyncLibrary.GetPathFromFileOrFolderName(SourceFolderInfo.FullNameTarget)) &
-                                                         SourceFolderInfo.ShortNameSource, WholeErrorMessage)
+                                                         SourceFolderInfo.ShortNameSource, WholeErrorMessage) Then
+                                    AddErrorMessage(CurrentRule.RuleNumber, WholeErrorMessage)
+                                End If
                             End If
                         End If
                     End If

@@ -452,11 +452,16 @@ Partial Module SyncProcessing
       FullFileNameLogFile = pCurrentOptions.FullFileNameLogFile
     End If
 
-    Dim StreamReaderForRead = New StreamReader(FullFileNameTmpLogFile)
+    Dim StreamReaderForRead As StreamReader
     Dim ReadValueOld As String
     Dim ReadValue As String
-    ReadValueOld = StreamReaderForRead.ReadToEnd()
-    StreamReaderForRead.Close()
+    Try
+      StreamReaderForRead = New StreamReader(FullFileNameTmpLogFile)
+      ReadValueOld = StreamReaderForRead.ReadToEnd()
+      StreamReaderForRead.Close()
+    Catch ex As System.Exception
+      Exit Sub
+    End Try
 
     Dim FileSizeReached As Boolean = False
 
@@ -559,8 +564,13 @@ Partial Module SyncProcessing
           End While
         End If
 
-        LogFileData.Write(ReadValue)
-        LogFileData.Close()
+        Try
+          LogFileData.Write(ReadValue)
+        Catch ex As System.Exception
+          Exit Sub
+        Finally
+          LogFileData.Close()
+        End Try
 
         Try
           System.IO.File.SetAttributes(FullFileNameLogFile, FileAttributesFullFileNameLogFile)
@@ -644,6 +654,7 @@ Partial Module SyncProcessing
 
       End While
     End If
+    ProcessCommand.Dispose()
 
   End Sub
 

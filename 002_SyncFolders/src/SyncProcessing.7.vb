@@ -182,22 +182,19 @@ Partial Module SyncProcessing
             Dim MailFromPassword As String = "...to be filled..."
             Dim Port As Long = 587
             Dim EnableSsl As Boolean = True
-            Dim oSmtp As New System.Net.Mail.SmtpClient
-            Dim oMail As New System.Net.Mail.MailMessage
-
-            oSmtp.Host = Provider
-            oSmtp.Port = Port
-            oSmtp.EnableSsl = EnableSsl
-            oSmtp.Credentials = New System.Net.NetworkCredential(MailFrom, MailFromPassword)
-            oMail.From = New System.Net.Mail.MailAddress(MailFrom, "SyncFolders Reporting")
-            oMail.To.Add(New System.Net.Mail.MailAddress("recipient@mail.example"))
-            oMail.Subject = "SyncFolders Result - Backup of My Data"
-            oMail.Body = "<h1>SyncFolders Result - Backup of My Data</h1>"
-            ' Body is sent as HTML, so the heading tags in the body are rendered.
-            oMail.IsBodyHtml = True
-            oSmtp.Send(oMail)
-            oMail.Dispose()
-            oSmtp.Dispose()
+            Using oSmtp As New System.Net.Mail.SmtpClient, oMail As New System.Net.Mail.MailMessage
+                oSmtp.Host = Provider
+                oSmtp.Port = Port
+                oSmtp.EnableSsl = EnableSsl
+                oSmtp.Credentials = New System.Net.NetworkCredential(MailFrom, MailFromPassword)
+                oMail.From = New System.Net.Mail.MailAddress(MailFrom, "SyncFolders Reporting")
+                oMail.To.Add(New System.Net.Mail.MailAddress("recipient@mail.example"))
+                oMail.Subject = "SyncFolders Result - Backup of My Data"
+                oMail.Body = "<h1>SyncFolders Result - Backup of My Data</h1>"
+                ' Body is sent as HTML, so the heading tags in the body are rendered.
+                oMail.IsBodyHtml = True
+                oSmtp.Send(oMail)
+            End Using
         Catch ex As Exception
             ErrorMessage = ex.Message
         End Try

@@ -374,8 +374,8 @@ Partial Module SyncProcessing
 
                 Case FILE_ACTION.DeleteTargetFile
                     If Not CurrentSimulateOnly And CurrentFolderInfo.FolderIconIndex = -1 Then
-                        CurrentFolderInfo.FolderIconIndex = SystemImageListManager.GetSystemIconIndex(CurrentFolderInfo.FullNameSource, True, True, False, CurrentFolderInfo.SourceIsSymBolicLinkOrJunction)
-                        CurrentFolderInfo.FolderSelectedIconIndex = SystemImageListManager.GetSystemIconIndex(CurrentFolderInfo.FullNameSource, True, True, True, CurrentFolderInfo.SourceIsSymBolicLinkOrJunction)
+                        CurrentFolderInfo.FolderIconIndex = SystemImageListManager.GetSystemIconIndex(CurrentFolderInfo.FullNameTarget, True, True, False, CurrentFolderInfo.TargetIsSymBolicLinkOrJunction)
+                        CurrentFolderInfo.FolderSelectedIconIndex = SystemImageListManager.GetSystemIconIndex(CurrentFolderInfo.FullNameTarget, True, True, True, CurrentFolderInfo.TargetIsSymBolicLinkOrJunction)
                     End If
                     If DeleteFileFromFolder(CurrentFileInfo.PrimaryKey, CurrentFolderInfo.FullNameTarget, CurrentFileInfo.FullNameTarget, CurrentFileInfo.ShortNameTarget, CurrentFileInfo.RelativeFileName, CurrentFileInfo.SizeSource, CurrentFileInfo.SizeTarget, CurrentFileInfo.DateSource, CurrentFileInfo.DateTarget, CurrentFileInfo.FileExistsInSource, CurrentFileInfo.FileExistsInTarget, CurrentFileInfo.SourceIsSymBolicLinkOrJunction, CurrentFileInfo.TargetIsSymBolicLinkOrJunction, SynchronizationResult.SOURCE_OR_TARGET_FOLDER.TargetFolder, CurrentFolderInfo.FolderIconIndex, CurrentFolderInfo.FolderSelectedIconIndex) Then
                         CurrentFolderInfo.NumberOfFilesTarget -= 1

@@ -6,6 +6,7 @@ Imports System.IO
 ''' The task service. Its only folder is RootFolder.
 ''' </summary>
 Public Class TaskService
+  Implements IDisposable
 
   Private ReadOnly mRootFolder As New TaskFolder
 
@@ -31,6 +32,12 @@ Public Class TaskService
     If FileName Is Nothing Then Return Nothing
     Return TaskStore.ReadTask(FileName)
   End Function
+
+  ''' <summary>
+  ''' Nothing is held open between calls, so there is nothing to release.
+  ''' </summary>
+  Public Sub Dispose() Implements IDisposable.Dispose
+  End Sub
 
 End Class
 

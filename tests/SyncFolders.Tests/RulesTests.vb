@@ -20,7 +20,8 @@ Public Class RulesTests
     Public Sub EditedRuleIsKeptInTheRulesFileAndImportedWithANewNumber()
         Dim Folder As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName
         Dim Source As String = Directory.CreateDirectory(Path.Combine(Folder, "src", "sub")).Parent.FullName
-        Dim Target As String = Path.Combine(Folder, "tgt")
+        ' The target's name begins with the source's name.
+        Dim Target As String = Directory.CreateDirectory(Path.Combine(Folder, "src2", "old")).Parent.FullName
         Dim RulesFile As String = Path.Combine(Folder, "rules.rls")
         File.WriteAllText(RulesFile, "")
         pCurrentOptions = New SyncOptions.OPTIONS_DEFINITION
@@ -54,6 +55,7 @@ Public Class RulesTests
                         CType(Dialog, FolderFilterForm).ComOK.PerformClick()
                     Else
                         CType(Dialog, FolderTreeForm).FolderTree.Nodes(0).Nodes.Cast(Of TreeNode).Single(Function(Node) Node.Text = "sub").Checked = False
+                        CType(Dialog, FolderTreeForm).FolderTree.Nodes(1).Nodes.Cast(Of TreeNode).Single(Function(Node) Node.Text = "old").Checked = False
                         CType(Dialog, FolderTreeForm).ComOKClose.PerformClick()
                     End If
                 End Sub)
@@ -77,7 +79,7 @@ Public Class RulesTests
 
             ' The run reads the rule that the row gives.
             Dim Rule As RULE_DEFINITION = GetRuleFromListViewItem(Main.Rules.Items(0))
-            Assert.Equal({Source, Target, "*.txt | *.doc", "\sub,\typed", Target & "\History"}, {Rule.SourceFolder, Rule.TargetFolder, Rule.FilterFileShouldMatch, String.Join(",", Rule.SubfoldersToExclude), Rule.HistoryFolder})
+            Assert.Equal({Source, Target, "*.txt | *.doc", "\sub,\old,\typed", Target & "\History"}, {Rule.SourceFolder, Rule.TargetFolder, Rule.FilterFileShouldMatch, String.Join(",", Rule.SubfoldersToExclude), Rule.HistoryFolder})
             Assert.Equal(SYNC_TYPE.Backup, Rule.SyncType)
             Assert.Equal(Color.Yellow.ToArgb, Main.Rules.Items(0).BackColor.ToArgb)
 
@@ -87,6 +89,13 @@ Public Class RulesTests
             Assert.Equal(Saved, Shown(Main.Rules))
             Main.ToolStripRedo.PerformClick()
             Assert.Equal(Target, Main.Rules.Items(0).SubItems(3).Text)
+            ' After a click on the colouring button with no rule selected, undo takes back the
+            ' next edit alone.
+            Main.Rules.SelectedItems.Clear()
+            Main.ToolStripRuleColoring.PerformClick()
+            Main.Rules.Items(0).Checked = False
+            Main.ToolStripUndo.PerformClick()
+            Assert.Equal({"True", Target}, {Main.Rules.Items(0).Checked.ToString, Main.Rules.Items(0).SubItems(3).Text})
 
             ' An import adds the rules with new numbers and leaves the colours of the list alone.
             Answered(Sub() CallPrivate(Main, "OpenRulesFile", RulesFile, True, True, True, False))

@@ -47,7 +47,13 @@ Public Class ScanAndSynchronizeTests
         Files.FilterShowDeletions.Checked = True
         Assert.Equal(13, Files.FilesView.VirtualListSize)
 
-        ' The right-click menu sets another action; the no-action filter then hides the row.
+        ' The right-click menu offers both directions for a file that goes from source to target,
+        ' and sets another action; the no-action filter then hides the row.
+        Files.FilesView.Items(0).Selected = True
+        CallPrivate(Files, "FilesView_MouseUp", Files.FilesView, New MouseEventArgs(MouseButtons.Right, 1, 0, 0, 0))
+        Files.RightMouseClickListView.Close()
+        Assert.True(Files.SyncFileFromSourceToTarget.Available And Files.SyncFileFromTargetToSource.Available)
+        Files.FilesView.Items(0).Selected = False
         Files.FilesView.Items(1).Selected = True
         Files.NoAction.PerformClick()
         Assert.Equal("001 new.txt: " & Said(SYNC_RESULT_ACTION.NoAction, True), Rows()(1))
