@@ -190,9 +190,6 @@ Partial Public Class EditRuleForm
 
     Private Function ContinueAfterAllChecks() As Boolean
         Dim ErrMsg As String
-        Dim RuleIndex As Integer
-
-        RuleIndex = MainForm.GetRuleIndexViaRuleNumber(RuleNumber.Text)
 
         ContinueAfterAllChecks = False
         ErrMsg = ""

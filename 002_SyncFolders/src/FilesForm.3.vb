@@ -225,27 +225,18 @@ Partial Public Class FilesForm
         Dim ShowSpentHoursString As String
         Dim ShowSpentMinutesString As String
         Dim ShowSpentSecondsString As String
+        Dim Elapsed As TimeSpan = TimeSpentStopWatch.Elapsed
 
+        ' Only the final display rounds up. 00:01:07.600 shows as 00:01:08 at the end, but as
+        ' 00:01:07 while running; 00:00:59.600 shows as 00:01:00.
+        If IsFinal And (Elapsed.Milliseconds > 500) Then
+            Elapsed = Elapsed.Add(TimeSpan.FromSeconds(1))
+        End If
         ' Days are folded into hours, so 1 day and 2 hours shows 26. Hours of 100 or more show
         ' with three digits.
-        ShowSpentHours = TimeSpentStopWatch.Elapsed.Hours + TimeSpentStopWatch.Elapsed.Days * 24
-        ShowSpentMinutes = TimeSpentStopWatch.Elapsed.Minutes
-        ' Only the final display rounds up. 00:01:07.600 shows as 00:01:08 at the end, but as
-        ' 00:01:07 while running.
-        If IsFinal And (TimeSpentStopWatch.Elapsed.Milliseconds > 500) Then
-            ShowSpentSeconds = TimeSpentStopWatch.Elapsed.Seconds + 1
-        Else
-            ShowSpentSeconds = TimeSpentStopWatch.Elapsed.Seconds
-        End If
-        ' A second rounded up to 60 carries into the minutes, and so on into the hours.
-        If ShowSpentSeconds = 60 Then
-            ShowSpentSeconds = 0
-            ShowSpentMinutes += 1
-        End If
-        If ShowSpentMinutes = 60 Then
-            ShowSpentMinutes = 0
-            ShowSpentHours += 1
-        End If
+        ShowSpentHours = Elapsed.Hours + Elapsed.Days * 24
+        ShowSpentMinutes = Elapsed.Minutes
+        ShowSpentSeconds = Elapsed.Seconds
 
         ShowSpentHoursString = IIf(ShowSpentHours < 10, "0" & Format(ShowSpentHours), Format(ShowSpentHours))
         ShowSpentMinutesString = IIf(ShowSpentMinutes < 10, "0" & Format(ShowSpentMinutes), Format(ShowSpentMinutes))
