@@ -1,8 +1,8 @@
 using System;
 using System.Drawing;
-using Microsoft.VisualBasic;
 using Microsoft.VisualBasic.CompilerServices;
 using System.Management;
+using Microsoft.Win32;
 
 namespace SyncFolders.General
 {
@@ -31,16 +31,15 @@ namespace SyncFolders.General
 
 		public static bool Windows7OrHigher()
 		{
-			bool result = GetOSVersionMajor() > 6
-			              || (GetOSVersionMajor() == 6 && GetOSVersionMinor() >= 1);
-			return result;
+			return GetOSVersionMajor() > 6
+			       || (GetOSVersionMajor() == 6 && GetOSVersionMinor() >= 1);
 		}
 
 		public static int GetOSVersionMajor()
 		{
 			// The registry value is preferred because Environment.OSVersion can report an older
 			// version to processes without a compatibility manifest; -1 means the value is absent.
-			int windowsVersionMajor = Convert.ToInt32(My.MyProject.Computer.Registry.GetValue("HKEY_LOCAL_MACHINE\\SOFTWARE\\Microsoft\\Windows NT\\CurrentVersion", "CurrentMajorVersionNumber", -1));
+			int windowsVersionMajor = Convert.ToInt32(Registry.GetValue("HKEY_LOCAL_MACHINE\\SOFTWARE\\Microsoft\\Windows NT\\CurrentVersion", "CurrentMajorVersionNumber", -1));
 			if (windowsVersionMajor == -1) {
 				windowsVersionMajor = Environment.OSVersion.Version.Major;
 			}
@@ -50,7 +49,7 @@ namespace SyncFolders.General
 		
 		public static int GetOSVersionMinor()
 		{
-			int windowsVersionMinor = Convert.ToInt32(My.MyProject.Computer.Registry.GetValue("HKEY_LOCAL_MACHINE\\SOFTWARE\\Microsoft\\Windows NT\\CurrentVersion", "CurrentMinorVersionNumber", -1));
+			int windowsVersionMinor = Convert.ToInt32(Registry.GetValue("HKEY_LOCAL_MACHINE\\SOFTWARE\\Microsoft\\Windows NT\\CurrentVersion", "CurrentMinorVersionNumber", -1));
 			if (windowsVersionMinor == -1) {
 				windowsVersionMinor = Environment.OSVersion.Version.Minor;
 			}
@@ -60,7 +59,7 @@ namespace SyncFolders.General
 		
 		public static int GetOSVersionBuild()
 		{
-			int windowsVersionBuild = Convert.ToInt32(My.MyProject.Computer.Registry.GetValue("HKEY_LOCAL_MACHINE\\SOFTWARE\\Microsoft\\Windows NT\\CurrentVersion", "CurrentBuildNumber", -1));
+			int windowsVersionBuild = Convert.ToInt32(Registry.GetValue("HKEY_LOCAL_MACHINE\\SOFTWARE\\Microsoft\\Windows NT\\CurrentVersion", "CurrentBuildNumber", -1));
 			if (windowsVersionBuild == -1) {
 				windowsVersionBuild = Environment.OSVersion.Version.Build;
 			}
@@ -76,17 +75,17 @@ namespace SyncFolders.General
 			return architecture.Contains("64");
 		}
 
-		public static Color HexToColor(string HexValue)
+		public static Color HexToColor(string hexValue)
 		{
 			// ColorTranslator.FromHtml needs the leading '#' to read the text as hex, so one is
 			// added when missing.
-			if (!HexValue.StartsWith("#")) {
-				HexValue = "#" + HexValue;
+			if (!hexValue.StartsWith("#")) {
+				hexValue = "#" + hexValue;
 			}
 			
 			Color color;
 			try {
-				color = ColorTranslator.FromHtml(HexValue);
+				color = ColorTranslator.FromHtml(hexValue);
 			} catch (Exception) {
 				// Unparseable input yields the empty default Color rather than an exception.
 				color = default(Color);
@@ -103,7 +102,7 @@ namespace SyncFolders.General
 			byte[] bytes = {color.R, color.G, color.B};
 			char[] chars = new char[bytes.Length * 2];
 			
-			for (int i = 0; i <= bytes.Length - 1; i++) {
+			for (int i = 0; i < bytes.Length; i++) {
 				int b = bytes[i];
 				chars[i * 2] = hexDigits[b >> 4];
 				chars[i * 2 + 1] = hexDigits[b & 0xF];
