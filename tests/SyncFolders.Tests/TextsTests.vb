@@ -7,7 +7,7 @@ Public Class TextsTests
 
     <Fact>
     Public Sub EveryKeyThatTheSourcesPassHasAText()
-        Dim Sources As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "..", "002_SyncFolders", "src")
+        Dim Sources As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "..", "SyncFolders", "src")
         Dim Missing As New List(Of String)
         For Each FileName In Directory.GetFiles(Sources, "*.vb", SearchOption.AllDirectories)
             For Each Found As Match In Regex.Matches(File.ReadAllText(FileName), "GetResourceString\(""([^""]+)""\s*[,)]")

@@ -8,8 +8,6 @@ Imports Microsoft.Win32.TaskScheduler
 Imports SyncFolders.SyncLibrary
 Imports SyncFolders.SynchronizationResult
 Imports SyncFolders.SyncDatabase
-Imports SyncFolders.SortCollection
-Imports SyncFolders.SortListView
 
 Partial Module SyncProcessing
 

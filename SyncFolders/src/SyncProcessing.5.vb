@@ -1,5 +1,4 @@
 Imports System.IO
-Imports SyncLibrary
 
 Partial Module SyncProcessing
 

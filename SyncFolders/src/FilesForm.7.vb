@@ -1,4 +1,3 @@
-Imports SyncFolders.General.ProgressInfo
 Imports System.IO
 Imports System.Runtime.ConstrainedExecution
 Imports System.Security.Permissions

@@ -1,7 +1,5 @@
 Imports System.IO
 Imports System.Threading
-Imports SyncFolders.ToolBoxMenu.SyncProcess
-Imports SyncLibrary
 
 Partial Module SyncProcessing
 

@@ -1,6 +1,5 @@
 Imports System.Runtime.InteropServices
 Imports System.Threading
-Imports SyncFolders.SyncConstants
 Imports SyncFolders.SynchronizationResult
 Imports Microsoft.Win32
 Imports System.ComponentModel

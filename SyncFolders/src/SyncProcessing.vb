@@ -1,7 +1,6 @@
 Imports System.IO
 Imports System.Windows.Forms
 Imports Microsoft.Win32.TaskScheduler
-Imports SyncFolders.SyncLibrary.General
 
 Partial Module SyncProcessing
 
