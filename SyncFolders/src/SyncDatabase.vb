@@ -364,26 +364,26 @@ Public Class SyncDatabase
 	''' </summary>
 	Private Sub AddFolderToDatabase(ByRef AllFolders As List(Of FOLDER_ENTRY_STRUCTURE), ByVal RelativeFolderName As String)
 
-		Dim FilePosition As Integer
+		Dim FolderPosition As Integer
 		Dim NewFolder As FOLDER_ENTRY_STRUCTURE
 
 		If mErrorFound Then Exit Sub
 
-		FilePosition = 0
+		FolderPosition = 0
 
-		If Not FolderFound(AllFolders, RelativeFolderName.ToLower, FilePosition) Then
+		If Not FolderFound(AllFolders, RelativeFolderName.ToLower, FolderPosition) Then
 
 			NewFolder.Files = New List(Of FILE_ENTRY_STRUCTURE)()
 			NewFolder.RelativeFolderName = RelativeFolderName.ToLower
 			NewFolder.FolderExistsAfterProcessing = True
-			AllFolders.Insert(FilePosition, NewFolder)
+			AllFolders.Insert(FolderPosition, NewFolder)
 
 		Else
 			' Entries are structures, so the changed copy must be written back into the list.
-			NewFolder = AllFolders.Item(FilePosition)
+			NewFolder = AllFolders.Item(FolderPosition)
 			NewFolder.FolderExistsAfterProcessing = True
 
-			AllFolders.Item(FilePosition) = NewFolder
+			AllFolders.Item(FolderPosition) = NewFolder
 		End If
 
 	End Sub
@@ -406,18 +406,18 @@ Public Class SyncDatabase
 
 	Private Sub SetFolderInDatabaseToExistsAfterProcessing(ByRef AllFolders As List(Of FOLDER_ENTRY_STRUCTURE), ByVal RelativeFolderName As String, ByVal AlsoFilesInFolder As Boolean)
 
-		Dim FilePosition As Integer
+		Dim FolderPosition As Integer
 		Dim CurrentFolder As FOLDER_ENTRY_STRUCTURE
 		Dim CurrentFile As FILE_ENTRY_STRUCTURE
 		Dim CurrentFileIndex As Integer
 
 		If mErrorFound Then Exit Sub
 
-		FilePosition = 0
+		FolderPosition = 0
 
-		If FolderFound(AllFolders, RelativeFolderName.ToLower, FilePosition) Then
+		If FolderFound(AllFolders, RelativeFolderName.ToLower, FolderPosition) Then
 
-			CurrentFolder = AllFolders.Item(FilePosition)
+			CurrentFolder = AllFolders.Item(FolderPosition)
 
 			If AlsoFilesInFolder Then
 				' Files
@@ -431,7 +431,7 @@ Public Class SyncDatabase
 			End If
 
 			CurrentFolder.FolderExistsAfterProcessing = True
-			AllFolders.Item(FilePosition) = CurrentFolder
+			AllFolders.Item(FolderPosition) = CurrentFolder
 
 			' Also marks the chain of parent folders present.
 			If (RelativeFolderName.Length > 0) Then SetParentFolderInDatabaseToExists(AllFolders, GetPathFromFileOrFolderName(RelativeFolderName))
@@ -461,15 +461,15 @@ Public Class SyncDatabase
 	''' </summary>
 	Private Sub RemoveFolderFromDatabase(ByRef AllFolders As List(Of FOLDER_ENTRY_STRUCTURE), ByVal RelativeFolderName As String)
 
-		Dim FilePosition As Integer
+		Dim FolderPosition As Integer
 
 		If mErrorFound Then Exit Sub
 
-		FilePosition = 0
+		FolderPosition = 0
 
-		If FolderFound(AllFolders, RelativeFolderName.ToLower, FilePosition) Then
+		If FolderFound(AllFolders, RelativeFolderName.ToLower, FolderPosition) Then
 
-			AllFolders.RemoveAt(FilePosition)
+			AllFolders.RemoveAt(FolderPosition)
 
 		End If
 
@@ -498,22 +498,22 @@ Public Class SyncDatabase
 	''' </summary>
 	Private Sub SetAllSubFoldersInFolderToExistsAfterProcessing(ByRef AllFolders As List(Of FOLDER_ENTRY_STRUCTURE), ByVal RelativeFolderName As String)
 
-		Dim FilePosition As Integer
+		Dim FolderPosition As Integer
 		Dim CurrentFolder As FOLDER_ENTRY_STRUCTURE
 		Dim CurrentFile As FILE_ENTRY_STRUCTURE
 		Dim CurrentFileIndex As Integer
 
 		If mErrorFound Then Exit Sub
 
-		FilePosition = 0
+		FolderPosition = 0
 
-		If FolderFound(AllFolders, RelativeFolderName.ToLower, FilePosition) Then
+		If FolderFound(AllFolders, RelativeFolderName.ToLower, FolderPosition) Then
 
-			FilePosition = FilePosition + 1
+			FolderPosition = FolderPosition + 1
 
-			While FilePosition <= AllFolders.Count - 1
+			While FolderPosition <= AllFolders.Count - 1
 
-				CurrentFolder = AllFolders.Item(FilePosition)
+				CurrentFolder = AllFolders.Item(FolderPosition)
 
 				If CurrentFolder.RelativeFolderName > "" Then
 					If CurrentFolder.RelativeFolderName.Length > RelativeFolderName.Length Then
@@ -530,22 +530,22 @@ Public Class SyncDatabase
 
 							Next
 
-							AllFolders.Item(FilePosition) = CurrentFolder
-							FilePosition = FilePosition + 1
+							AllFolders.Item(FolderPosition) = CurrentFolder
+							FolderPosition = FolderPosition + 1
 						Else
-							FilePosition = AllFolders.Count
+							FolderPosition = AllFolders.Count
 						End If
 					Else
 
 						' CurrentFolder.RelativeFolderName.Length > RelativeFolderName.Length
 
-						FilePosition = AllFolders.Count
+						FolderPosition = AllFolders.Count
 					End If
 				Else
 
 					' CurrentFolder.RelativeFolderName > ""
 
-					FilePosition = AllFolders.Count
+					FolderPosition = AllFolders.Count
 				End If   ' If CurrentFolder.RelativeFolderName > ""
 
 			End While
@@ -575,13 +575,13 @@ Public Class SyncDatabase
 	''' </summary>
 	Private Function DatabaseContainsFolder(ByRef AllFolders As List(Of FOLDER_ENTRY_STRUCTURE), ByVal RelativeFolderName As String) As Boolean
 
-		Dim FilePosition As Integer
+		Dim FolderPosition As Integer
 
 		If mErrorFound Then Exit Function
 
-		FilePosition = 0
+		FolderPosition = 0
 
-		DatabaseContainsFolder = FolderFound(AllFolders, RelativeFolderName.ToLower, FilePosition)
+		DatabaseContainsFolder = FolderFound(AllFolders, RelativeFolderName.ToLower, FolderPosition)
 
 	End Function
 
@@ -1077,9 +1077,9 @@ Public Class SyncDatabase
 				objTextFile.WriteLine("DatabaseFileSyncFolders")
 
 				' Write all sync numbers that are on disk to the database
-				For FolderPosition = 0 To SyncNumbers.Count - 1
+				For SyncNumberIndex As Integer = 0 To SyncNumbers.Count - 1
 
-					CurrentSyncNumberData = SyncNumbers.Item(FolderPosition)
+					CurrentSyncNumberData = SyncNumbers.Item(SyncNumberIndex)
 
 					' When the current pair's data is removed, its guid and number lines are left
 					' out along with its folder blocks; lines of other pairs stay.
@@ -1132,11 +1132,11 @@ Public Class SyncDatabase
 
 				' The saved data is added again to the database
 
-				For FolderPosition = 0 To SavedData.Count - 1
+				For SavedDataIndex As Integer = 0 To SavedData.Count - 1
 					' Any saved block makes the record non-empty, even when the current data is
 					' removed.
 					DatabaseIsEmptyAfterSave = False
-					objTextFile.WriteLine(SavedData.Item(FolderPosition).ToString())
+					objTextFile.WriteLine(SavedData.Item(SavedDataIndex))
 
 				Next
 
@@ -1155,7 +1155,7 @@ Public Class SyncDatabase
 				' Up to 30 attempts, 100 ms apart, each checked for the gzip magic number.
 				' mErrorFound is cleared at the start of each attempt, so only the last attempt's
 				' error remains.
-				For FilePosition = 1 To 30
+				For Attempt As Integer = 1 To 30
 					mErrorFound = False
 					mErrorMessage = ""
 					If CompressDatabaseFile(TempDatabaseFileNameCompressed, TempDatabaseFileName) Then
@@ -1198,7 +1198,7 @@ Public Class SyncDatabase
 
 				' Same retry scheme as above; a copy whose header is not gzip is deleted before
 				' the next attempt.
-				For FilePosition = 1 To 30
+				For Attempt As Integer = 1 To 30
 					mErrorFound = False
 					mErrorMessage = ""
 					If Not CopyNamedFile(TempDatabaseFileNameCompressed, NewDatabaseFileName, ErrorInfo) Then
@@ -1407,7 +1407,7 @@ Public Class SyncDatabase
 #Region "Load database"
 	Private Function LoadDatabase(ByRef AllFolders As List(Of FOLDER_ENTRY_STRUCTURE), ByVal DatabaseNameDeCompressed As String, ByRef SavedData As List(Of String)) As Boolean
 
-		Dim FilePosition As Integer
+		Dim SeparatorPosition As Integer
 		Dim ReadString As String
 		Dim FoundSyncNumber As Boolean = True
 		Dim CurrentFolder As FOLDER_ENTRY_STRUCTURE
@@ -1449,15 +1449,15 @@ Public Class SyncDatabase
 
 					If (ReadString.Length >= 3) AndAlso (Mid(ReadString, 1, 3) = "|F|") Then
 						' Folder
-						FilePosition = NextCharPosition(ReadString, 4, "|")
+						SeparatorPosition = NextCharPosition(ReadString, 4, "|")
 						' Only blocks whose number equals the current sync number are loaded into
 						' AllFolders. Blocks of other numbers, with their file lines, go to
 						' SavedData verbatim and are written back unchanged on save. Blocks are
 						' matched by number, not by guid.
-						If CInt(Mid(ReadString, 4, FilePosition - 4)) = mCurrentSyncNumber.SyncNumber Then
+						If CInt(Mid(ReadString, 4, SeparatorPosition - 4)) = mCurrentSyncNumber.SyncNumber Then
 							' Add folder to database
 
-							CurrentFolder.RelativeFolderName = Mid(ReadString, FilePosition + 1)
+							CurrentFolder.RelativeFolderName = Mid(ReadString, SeparatorPosition + 1)
 							CurrentFolder.FolderExistsAfterProcessing = False
 							CurrentFolder.Files = New List(Of FILE_ENTRY_STRUCTURE)()
 
@@ -1632,7 +1632,7 @@ Public Class SyncDatabase
 	Private Function GetSyncNumbers(ByVal DatabaseNameDeCompressed As String) As List(Of SYNC_NUMBER_DATA)
 
 		Dim CurrentSyncNumberData As SYNC_NUMBER_DATA
-		Dim FilePosition As Integer
+		Dim SyncNumberPosition As Integer
 		Dim swReader As StreamReader = Nothing
 
 		GetSyncNumbers = New List(Of SYNC_NUMBER_DATA)()
@@ -1666,9 +1666,9 @@ Public Class SyncDatabase
 
 							CurrentSyncNumberData.SyncNumber = CInt(Mid(ReadString, 15))
 
-							If SyncNumberFound(GetSyncNumbers, CurrentSyncNumberData.SyncGuid, FilePosition) = False Then
+							If SyncNumberFound(GetSyncNumbers, CurrentSyncNumberData.SyncGuid, SyncNumberPosition) = False Then
 
-								GetSyncNumbers.Insert(FilePosition, CurrentSyncNumberData)
+								GetSyncNumbers.Insert(SyncNumberPosition, CurrentSyncNumberData)
 
 							End If
 						End If
@@ -1695,51 +1695,51 @@ Public Class SyncDatabase
 	''' without any bar gives an entry with default values. A missing final bar leaves the hash
 	''' empty.
 	''' </summary>
-	Private Function TransformStringToDatabaseElement(ByVal Str As String) As FILE_ENTRY_STRUCTURE
+	Private Function TransformStringToDatabaseElement(ByVal DatabaseLine As String) As FILE_ENTRY_STRUCTURE
 
 		Dim ReadString As String
-		Dim FilePosition As Integer
+		Dim SeparatorPosition As Integer
 		Dim NewFileEntry As FILE_ENTRY_STRUCTURE
 
-		ReadString = Str
+		ReadString = DatabaseLine
 
 		' Determine short file name
 
-		FilePosition = InStr(ReadString, "|", CompareMethod.Binary)
-		If FilePosition > 0 Then
+		SeparatorPosition = InStr(ReadString, "|", CompareMethod.Binary)
+		If SeparatorPosition > 0 Then
 
-			NewFileEntry.ShortFileName = Mid(ReadString, 1, FilePosition - 1)
+			NewFileEntry.ShortFileName = Mid(ReadString, 1, SeparatorPosition - 1)
 
 			' Determine last written date
 
-			ReadString = Mid(ReadString, FilePosition + 1)
-			FilePosition = InStr(ReadString, "|", CompareMethod.Binary)
-			If FilePosition > 0 Then
+			ReadString = Mid(ReadString, SeparatorPosition + 1)
+			SeparatorPosition = InStr(ReadString, "|", CompareMethod.Binary)
+			If SeparatorPosition > 0 Then
 
 				Dim StrLastWrite As String
-				StrLastWrite = Mid(ReadString, 1, FilePosition - 1)
+				StrLastWrite = Mid(ReadString, 1, SeparatorPosition - 1)
 				NewFileEntry.LastWriteDateUTC = StringFromFileToDate(StrLastWrite)
 
 			End If
 
 			' Determine file length
 
-			ReadString = Mid(ReadString, FilePosition + 1)
-			FilePosition = InStr(ReadString, "|", CompareMethod.Binary)
-			If FilePosition > 0 Then
+			ReadString = Mid(ReadString, SeparatorPosition + 1)
+			SeparatorPosition = InStr(ReadString, "|", CompareMethod.Binary)
+			If SeparatorPosition > 0 Then
 
 				' CLng throws on a non-numeric length; the exception reaches the handler in
 				' LoadDatabase and fails the load.
-				NewFileEntry.FileLength = CLng(Mid(ReadString, 1, FilePosition - 1))
+				NewFileEntry.FileLength = CLng(Mid(ReadString, 1, SeparatorPosition - 1))
 
 			End If
 
 			' determine hash value
-			ReadString = Mid(ReadString, FilePosition + 1)
-			FilePosition = InStr(ReadString, "|", CompareMethod.Binary)
-			If FilePosition > 0 Then
+			ReadString = Mid(ReadString, SeparatorPosition + 1)
+			SeparatorPosition = InStr(ReadString, "|", CompareMethod.Binary)
+			If SeparatorPosition > 0 Then
 
-				NewFileEntry.HashValue = Mid(ReadString, 1, FilePosition - 1)
+				NewFileEntry.HashValue = Mid(ReadString, 1, SeparatorPosition - 1)
 
 			Else
 				NewFileEntry.HashValue = ""
