@@ -71,7 +71,7 @@ Public Class LockedFile
                 End If
                 ' The original attributes are restored whether or not the retry worked. The open
                 ' handle keeps the lock.
-                Win32API.SetFileAttributes(ConvertToUnicodeName(mFileName), CInt(OriginalAttributes))
+                Win32API.SetFileAttributes(ConvertToUnicodeName(mFileName), OriginalAttributes)
             End If
             SetLock = mFileLockSet
         End If
