@@ -22,7 +22,7 @@ Partial Class AboutForm
         Me.LabelAuthor = New System.Windows.Forms.Label()
         Me.LabelLicense = New System.Windows.Forms.Label()
         Me.LabelVersion = New System.Windows.Forms.Label()
-        Me.Label9 = New System.Windows.Forms.Label()
+        Me.AuthorLabel = New System.Windows.Forms.Label()
         Me.LabelFreeware = New System.Windows.Forms.Label()
         Me.VersionLabel = New System.Windows.Forms.Label()
         Me.LinkLabelMailAddress = New System.Windows.Forms.LinkLabel()
@@ -69,15 +69,15 @@ Partial Class AboutForm
         Me.LabelVersion.TabIndex = 7
         Me.LabelVersion.Text = "Version"
         '
-        'Label9
+        'AuthorLabel
         '
-        Me.Label9.AutoSize = True
-        Me.Label9.Location = New System.Drawing.Point(117, 37)
-        Me.Label9.Margin = New System.Windows.Forms.Padding(3, 0, 0, 0)
-        Me.Label9.Name = "Label9"
-        Me.Label9.Size = New System.Drawing.Size(98, 13)
-        Me.Label9.TabIndex = 2
-        Me.Label9.Text = "Sam Example"
+        Me.AuthorLabel.AutoSize = True
+        Me.AuthorLabel.Location = New System.Drawing.Point(117, 37)
+        Me.AuthorLabel.Margin = New System.Windows.Forms.Padding(3, 0, 0, 0)
+        Me.AuthorLabel.Name = "AuthorLabel"
+        Me.AuthorLabel.Size = New System.Drawing.Size(98, 13)
+        Me.AuthorLabel.TabIndex = 2
+        Me.AuthorLabel.Text = "Sam Example"
         '
         'LabelFreeware
         '
@@ -255,7 +255,7 @@ Partial Class AboutForm
         Me.Controls.Add(Me.Label14)
         Me.Controls.Add(Me.Label6)
         Me.Controls.Add(Me.LabelEmail)
-        Me.Controls.Add(Me.Label9)
+        Me.Controls.Add(Me.AuthorLabel)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.None
         Me.MaximizeBox = False
         Me.MinimizeBox = False
@@ -272,7 +272,7 @@ Partial Class AboutForm
     Friend WithEvents LabelAuthor As System.Windows.Forms.Label
     Friend WithEvents LabelLicense As System.Windows.Forms.Label
     Friend WithEvents LabelVersion As System.Windows.Forms.Label
-    Friend WithEvents Label9 As System.Windows.Forms.Label
+    Friend WithEvents AuthorLabel As System.Windows.Forms.Label
     Friend WithEvents LabelFreeware As System.Windows.Forms.Label
     Friend WithEvents VersionLabel As System.Windows.Forms.Label
     Friend WithEvents LinkLabelMailAddress As System.Windows.Forms.LinkLabel

@@ -53,7 +53,7 @@ Public Class AboutForm
         ButtonClose.Focus()
     End Sub
 
-    Private Sub LinkLabel2_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles LinkLabelMailAddress.LinkClicked
+    Private Sub LinkLabelMailAddress_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles LinkLabelMailAddress.LinkClicked
         Dim Address As String
         Try
             Address = "mailto:" & SyncOptions.pCurrentOptions.MailAddress & "?subject=SyncFolders"
@@ -65,7 +65,7 @@ Public Class AboutForm
         End Try
     End Sub
 
-    Private Sub LinkLabel1_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles LinkLabelHomePage.LinkClicked
+    Private Sub LinkLabelHomePage_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles LinkLabelHomePage.LinkClicked
         Win32API.ShellExecute(IntPtr.Zero, "", SyncOptions.pCurrentOptions.WebAddressHomePage, "", "", 1)
     End Sub
 
@@ -74,7 +74,7 @@ Public Class AboutForm
     End Sub
 
     ' Mouse-control-procedures to move borderless Forms.
-    Private Sub PictureBoxTop_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs) _
+    Private Sub MoveForm_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs) _
         Handles HeaderPictureBox.MouseDown, LabelHeader.MouseDown
 
         ' Only the left button starts a drag. The press position is kept relative to the header
@@ -100,7 +100,7 @@ Public Class AboutForm
         End If
     End Sub
 
-    Private Sub PictureBoxEnhanced2_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) _
+    Private Sub MoveForm_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) _
         Handles HeaderPictureBox.MouseUp, LabelHeader.MouseUp
 
         ' Only releasing the left button ends the drag, matching the left-button start.

@@ -24,7 +24,7 @@ Partial Class DownloadFileForm
     Private Sub InitializeComponent()
         Me.BCancelProgress = New System.Windows.Forms.Button()
         Me.LabelDownloadInfo = New System.Windows.Forms.Label()
-        Me.ProgressBar1 = New System.Windows.Forms.ProgressBar()
+        Me.DownloadProgressBar = New System.Windows.Forms.ProgressBar()
         Me.LabelProgress = New System.Windows.Forms.Label()
         Me.LabelHeader = New System.Windows.Forms.Label()
         Me.HeaderPictureBox = New SyncFolders.PictureBoxEnhanced()
@@ -53,16 +53,16 @@ Partial Class DownloadFileForm
             "ter the download has completed."
         Me.LabelDownloadInfo.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
         '
-        'ProgressBar1
+        'DownloadProgressBar
         '
-        Me.ProgressBar1.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
+        Me.DownloadProgressBar.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.ProgressBar1.Location = New System.Drawing.Point(10, 82)
-        Me.ProgressBar1.MarqueeAnimationSpeed = 20
-        Me.ProgressBar1.Name = "ProgressBar1"
-        Me.ProgressBar1.Size = New System.Drawing.Size(402, 16)
-        Me.ProgressBar1.Style = System.Windows.Forms.ProgressBarStyle.Continuous
-        Me.ProgressBar1.TabIndex = 5
+        Me.DownloadProgressBar.Location = New System.Drawing.Point(10, 82)
+        Me.DownloadProgressBar.MarqueeAnimationSpeed = 20
+        Me.DownloadProgressBar.Name = "DownloadProgressBar"
+        Me.DownloadProgressBar.Size = New System.Drawing.Size(402, 16)
+        Me.DownloadProgressBar.Style = System.Windows.Forms.ProgressBarStyle.Continuous
+        Me.DownloadProgressBar.TabIndex = 5
         '
         'LabelProgress
         '
@@ -106,7 +106,7 @@ Partial Class DownloadFileForm
         Me.Controls.Add(Me.LabelHeader)
         Me.Controls.Add(Me.HeaderPictureBox)
         Me.Controls.Add(Me.LabelProgress)
-        Me.Controls.Add(Me.ProgressBar1)
+        Me.Controls.Add(Me.DownloadProgressBar)
         Me.Controls.Add(Me.LabelDownloadInfo)
         Me.Controls.Add(Me.BCancelProgress)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.None
@@ -125,7 +125,7 @@ Partial Class DownloadFileForm
     End Sub
     Friend WithEvents BCancelProgress As System.Windows.Forms.Button
     Friend WithEvents LabelDownloadInfo As System.Windows.Forms.Label
-    Friend WithEvents ProgressBar1 As System.Windows.Forms.ProgressBar
+    Friend WithEvents DownloadProgressBar As System.Windows.Forms.ProgressBar
     Friend WithEvents LabelProgress As System.Windows.Forms.Label
     Friend WithEvents HeaderPictureBox As SyncFolders.PictureBoxEnhanced
     Friend WithEvents LabelHeader As System.Windows.Forms.Label

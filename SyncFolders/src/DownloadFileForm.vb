@@ -104,7 +104,7 @@ Public Class DownloadFileForm
     ' ----- Start the actual file download -----
     Private Sub StartFileDownload()
         DownloadTimer.Enabled = False
-        ProgressBar1.Value = 0
+        DownloadProgressBar.Value = 0
 
         If Not Worker.IsBusy Then
             Worker.RunWorkerAsync()
@@ -150,16 +150,16 @@ Public Class DownloadFileForm
         DownloadProgressInfo = e.UserState
         If DownloadProgressInfo.TotalBytesToDo < 0 Then
             'The file length is unknown or infinite. No real progress must be reported, since otherwise it would be wrong to state progress
-            ProgressBar1.Style = ProgressBarStyle.Marquee
+            DownloadProgressBar.Style = ProgressBarStyle.Marquee
             LabelProgress.Text = (Math.Round(DownloadProgressInfo.TotalBytesDone / 1024, 0)).ToString + " KB"
         Else
-            ProgressBar1.Style = ProgressBarStyle.Continuous
-            ProgressBar1.Value = DownloadProgressInfo.PercentageCompleted
+            DownloadProgressBar.Style = ProgressBarStyle.Continuous
+            DownloadProgressBar.Value = DownloadProgressInfo.PercentageCompleted
             If DownloadProgressInfo.TotalBytesToDo > 0 Then
                 LabelProgress.Text = (Math.Round(DownloadProgressInfo.TotalBytesDone / 1024, 0)).ToString + "/" +
                                      (Math.Round(DownloadProgressInfo.TotalBytesToDo / 1024, 0)).ToString + " KB"
             End If
-            ProgressBar1.Refresh()
+            DownloadProgressBar.Refresh()
         End If
         LabelProgress.Refresh()
     End Sub
@@ -168,7 +168,7 @@ Public Class DownloadFileForm
     Private Sub Worker_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles Worker.RunWorkerCompleted
         If Not mResult.ResultDownloadCancelled And Not mResult.ResultErrorFound Then
             'Give the screen the appearance of a completed download
-            ProgressBar1.Value = 100
+            DownloadProgressBar.Value = 100
             If DownloadProgressInfo.TotalBytesToDo > 0 Then
                 LabelProgress.Text = (Math.Round(DownloadProgressInfo.TotalBytesDone / 1024, 0)).ToString + "/" +
                                      (Math.Round(DownloadProgressInfo.TotalBytesToDo / 1024, 0)).ToString + " KB"
@@ -195,7 +195,7 @@ Public Class DownloadFileForm
 
 #Region "Move Form"
     ' ----- The user clicks and holds the mouse over the picture on the form -----
-    Private Sub PictureBoxEnhanced2_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles HeaderPictureBox.MouseDown, LabelHeader.MouseDown
+    Private Sub MoveForm_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles HeaderPictureBox.MouseDown, LabelHeader.MouseDown
         If e.Button = Windows.Forms.MouseButtons.Left Then
             MoveForm = True
             MoveForm_MousePosition = e.Location
@@ -208,7 +208,7 @@ Public Class DownloadFileForm
     End Sub
 
     ' ----- The user releases the mouse after holding it down above the picture on the form-----
-    Private Sub PictureBoxEnhanced2_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles HeaderPictureBox.MouseUp, LabelHeader.MouseUp
+    Private Sub MoveForm_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles HeaderPictureBox.MouseUp, LabelHeader.MouseUp
         If e.Button = Windows.Forms.MouseButtons.Left Then
             MoveForm = False
         End If
@@ -220,7 +220,7 @@ Public Class DownloadFileForm
     Private Function DownloadFilesFromWeb(ByVal worker As System.ComponentModel.BackgroundWorker, ByVal e As System.ComponentModel.DoWorkEventArgs, ByVal TypeOfDownload As ClassCheckNewUpdate.DOWNLOAD_TYPE) As DOWNLOAD_FILE_RESULT
         Dim ResultDownloadSuseccesfull As Boolean = False
         Dim SystemTempFolder As String
-        Dim BackupDiskFile As String
+        Dim DiskFileName As String
         Dim ResultMessage As String
         Dim Result As DOWNLOAD_FILE_RESULT
         Dim ListOfDownloadLinks As List(Of ClassCheckNewUpdate.ONE_DOWNLOAD_LINK)
@@ -270,18 +270,18 @@ Public Class DownloadFileForm
 
             'Define the name of the fil which shall be saved on disk
             If TypeOfDownload = ClassCheckNewUpdate.DOWNLOAD_TYPE.DownloadInstallationFileToDisk Then
-                BackupDiskFile = FolderWithSlash(SystemTempFolder) + "setup.exe"
+                DiskFileName = FolderWithSlash(SystemTempFolder) + "setup.exe"
             ElseIf TypeOfDownload = ClassCheckNewUpdate.DOWNLOAD_TYPE.DownloadLatestVersionToDisk Then
-                BackupDiskFile = FolderWithSlash(SystemTempFolder) + "SyncFoldersLatestVersion.zip"
+                DiskFileName = FolderWithSlash(SystemTempFolder) + "SyncFoldersLatestVersion.zip"
             ElseIf TypeOfDownload = ClassCheckNewUpdate.DOWNLOAD_TYPE.DownloadLatestPortableVersionToDisk Then
-                BackupDiskFile = FolderWithSlash(SystemTempFolder) + "SyncFoldersLatestVersionPortable.zip"
+                DiskFileName = FolderWithSlash(SystemTempFolder) + "SyncFoldersLatestVersionPortable.zip"
             End If
 
             'Check that the file to overwrite/create do not exist from before 
-            If FileExists(BackupDiskFile) Then
-                If Not DeleteNamedFile(BackupDiskFile) Then
+            If FileExists(DiskFileName) Then
+                If Not DeleteNamedFile(DiskFileName) Then
                     Result.ResultErrorFound = True
-                    Result.ResultErrorMessage = GetResourceString("Message0163", BackupDiskFile)
+                    Result.ResultErrorMessage = GetResourceString("Message0163", DiskFileName)
                     Return Result
                 End If
             End If
@@ -299,7 +299,7 @@ Public Class DownloadFileForm
                 End If
 
                 If UrlToDownload <> "" AndAlso
-                    DownloadFileFromWeb(UrlToDownload, BackupDiskFile, ResultMessage, worker) Then
+                    DownloadFileFromWeb(UrlToDownload, DiskFileName, ResultMessage, worker) Then
                     ResultDownloadSuseccesfull = True
                 End If
 
@@ -327,7 +327,7 @@ Public Class DownloadFileForm
                 Return Result
             Else
                 'the installer was succesfully downloaded
-                Result.DownloadedFile = BackupDiskFile
+                Result.DownloadedFile = DiskFileName
             End If
 
         Catch ex2 As System.Threading.ThreadAbortException

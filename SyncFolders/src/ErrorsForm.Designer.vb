@@ -22,7 +22,7 @@ Partial Class ErrorsForm
         Me.components = New System.ComponentModel.Container()
         Me.Close_Button = New System.Windows.Forms.Button()
         Me.CheckForNewErrorTimer = New System.Windows.Forms.Timer(Me.components)
-        Me.Label1 = New System.Windows.Forms.Label()
+        Me.HintLabel = New System.Windows.Forms.Label()
         Me.ErrorsListView = New ListViewEx()
         Me.ColumnHeaderRule = New System.Windows.Forms.ColumnHeader()
         Me.ColumnHeaderError = New System.Windows.Forms.ColumnHeader()
@@ -43,15 +43,15 @@ Partial Class ErrorsForm
         'CheckForNewErrorTimer
         '
         '
-        'Label1
+        'HintLabel
         '
-        Me.Label1.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
-        Me.Label1.Location = New System.Drawing.Point(4, 233)
-        Me.Label1.Name = "Label1"
-        Me.Label1.Size = New System.Drawing.Size(456, 26)
-        Me.Label1.TabIndex = 3
-        Me.Label1.Text = "Double-click an error to view its full description in a message window."
-        Me.Label1.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.HintLabel.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
+        Me.HintLabel.Location = New System.Drawing.Point(4, 233)
+        Me.HintLabel.Name = "HintLabel"
+        Me.HintLabel.Size = New System.Drawing.Size(456, 26)
+        Me.HintLabel.TabIndex = 3
+        Me.HintLabel.Text = "Double-click an error to view its full description in a message window."
+        Me.HintLabel.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
         '
         'ErrorsListView
         '
@@ -96,7 +96,7 @@ Partial Class ErrorsForm
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.CancelButton = Me.Close_Button
         Me.ClientSize = New System.Drawing.Size(570, 264)
-        Me.Controls.Add(Me.Label1)
+        Me.Controls.Add(Me.HintLabel)
         Me.Controls.Add(Me.Close_Button)
         Me.Controls.Add(Me.ErrorsListView)
         Me.MinimumSize = New System.Drawing.Size(500, 160)
@@ -112,5 +112,5 @@ Partial Class ErrorsForm
     Friend WithEvents ColumnHeaderRule As System.Windows.Forms.ColumnHeader
     Friend WithEvents ColumnHeaderError As System.Windows.Forms.ColumnHeader
     Friend WithEvents CheckForNewErrorTimer As System.Windows.Forms.Timer
-    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents HintLabel As System.Windows.Forms.Label
 End Class

@@ -18,7 +18,7 @@ Public Class ErrorsForm
         ErrorsListView.Columns(0).Text = SyncLibrary.GetResourceString("LabelRule", Nothing, Nothing, Nothing)
         ErrorsListView.Columns(1).Text = SyncLibrary.GetResourceString("LabelErrorMessage", Nothing, Nothing, Nothing)
 
-        Label1.Text = SyncLibrary.GetResourceString("Message0167", Nothing, Nothing, Nothing)
+        HintLabel.Text = SyncLibrary.GetResourceString("Message0167", Nothing, Nothing, Nothing)
         Close_Button.Text = SyncLibrary.GetResourceString("LabelClose", Nothing, Nothing, Nothing)
     End Sub
     Private Sub ErrorsForm_Load(sender As Object, e As EventArgs) Handles MyBase.Load

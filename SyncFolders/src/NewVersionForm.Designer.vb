@@ -25,13 +25,13 @@ Partial Class NewVersionForm
     Private Sub InitializeComponent()
         Me.ButtonShowVersionText = New System.Windows.Forms.Button()
         Me.InformationLabel = New System.Windows.Forms.Label()
-        Me.PictureBox1 = New System.Windows.Forms.PictureBox()
+        Me.QuestionPictureBox = New System.Windows.Forms.PictureBox()
         Me.ButtonAnswerNo = New System.Windows.Forms.Button()
         Me.ButtonAnswerYes = New System.Windows.Forms.Button()
-        Me.Label1 = New System.Windows.Forms.Label()
+        Me.QuestionLabel = New System.Windows.Forms.Label()
         Me.LabelHeader = New System.Windows.Forms.Label()
         Me.HeaderPictureBox = New SyncFolders.PictureBoxEnhanced()
-        CType(Me.PictureBox1, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.QuestionPictureBox, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.HeaderPictureBox, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
         '
@@ -57,15 +57,15 @@ Partial Class NewVersionForm
         Me.InformationLabel.TabIndex = 2
         Me.InformationLabel.Text = "A newer version of SyncFolders is available."
         '
-        'PictureBox1
+        'QuestionPictureBox
         '
-        Me.PictureBox1.BackColor = System.Drawing.Color.Transparent
-        Me.PictureBox1.BackgroundImageLayout = System.Windows.Forms.ImageLayout.None
-        Me.PictureBox1.Location = New System.Drawing.Point(13, 36)
-        Me.PictureBox1.Name = "PictureBox1"
-        Me.PictureBox1.Size = New System.Drawing.Size(36, 31)
-        Me.PictureBox1.TabIndex = 5
-        Me.PictureBox1.TabStop = False
+        Me.QuestionPictureBox.BackColor = System.Drawing.Color.Transparent
+        Me.QuestionPictureBox.BackgroundImageLayout = System.Windows.Forms.ImageLayout.None
+        Me.QuestionPictureBox.Location = New System.Drawing.Point(13, 36)
+        Me.QuestionPictureBox.Name = "QuestionPictureBox"
+        Me.QuestionPictureBox.Size = New System.Drawing.Size(36, 31)
+        Me.QuestionPictureBox.TabIndex = 5
+        Me.QuestionPictureBox.TabStop = False
         '
         'ButtonAnswerNo
         '
@@ -93,17 +93,17 @@ Partial Class NewVersionForm
         Me.ButtonAnswerYes.Text = "Yes"
         Me.ButtonAnswerYes.UseVisualStyleBackColor = True
         '
-        'Label1
+        'QuestionLabel
         '
-        Me.Label1.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
+        Me.QuestionLabel.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.Label1.Location = New System.Drawing.Point(65, 54)
-        Me.Label1.Name = "Label1"
-        Me.Label1.Size = New System.Drawing.Size(370, 42)
-        Me.Label1.TabIndex = 6
-        Me.Label1.Text = "To close SyncFolders and install the latest version, click Yes. Otherwise, click N" &
+        Me.QuestionLabel.Location = New System.Drawing.Point(65, 54)
+        Me.QuestionLabel.Name = "QuestionLabel"
+        Me.QuestionLabel.Size = New System.Drawing.Size(370, 42)
+        Me.QuestionLabel.TabIndex = 6
+        Me.QuestionLabel.Text = "To close SyncFolders and install the latest version, click Yes. Otherwise, click N" &
     "o."
-        Me.Label1.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.QuestionLabel.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
         '
         'LabelHeader
         '
@@ -138,10 +138,10 @@ Partial Class NewVersionForm
         Me.ClientSize = New System.Drawing.Size(446, 132)
         Me.Controls.Add(Me.LabelHeader)
         Me.Controls.Add(Me.HeaderPictureBox)
-        Me.Controls.Add(Me.Label1)
+        Me.Controls.Add(Me.QuestionLabel)
         Me.Controls.Add(Me.ButtonAnswerYes)
         Me.Controls.Add(Me.ButtonAnswerNo)
-        Me.Controls.Add(Me.PictureBox1)
+        Me.Controls.Add(Me.QuestionPictureBox)
         Me.Controls.Add(Me.InformationLabel)
         Me.Controls.Add(Me.ButtonShowVersionText)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.None
@@ -151,7 +151,7 @@ Partial Class NewVersionForm
         Me.Name = "NewVersionForm"
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.Text = "New version"
-        CType(Me.PictureBox1, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.QuestionPictureBox, System.ComponentModel.ISupportInitialize).EndInit()
         CType(Me.HeaderPictureBox, System.ComponentModel.ISupportInitialize).EndInit()
         Me.ResumeLayout(False)
         Me.PerformLayout()
@@ -160,10 +160,10 @@ Partial Class NewVersionForm
 
     Friend WithEvents ButtonShowVersionText As Button
     Friend WithEvents InformationLabel As Label
-    Friend WithEvents PictureBox1 As PictureBox
+    Friend WithEvents QuestionPictureBox As PictureBox
     Friend WithEvents ButtonAnswerNo As Button
     Friend WithEvents ButtonAnswerYes As Button
-    Friend WithEvents Label1 As Label
+    Friend WithEvents QuestionLabel As Label
     Friend WithEvents HeaderPictureBox As PictureBoxEnhanced
     Friend WithEvents LabelHeader As Label
 End Class

@@ -25,13 +25,13 @@ Public Class NewVersionForm
 
         Me.Icon = MainForm.Icon
         Me.Text = GetResourceString("LabelNewVersion", Nothing, Nothing, Nothing)
-        Me.PictureBox1.Image = System.Drawing.SystemIcons.Question.ToBitmap
+        Me.QuestionPictureBox.Image = System.Drawing.SystemIcons.Question.ToBitmap
         Me.InformationLabel.Text = GetResourceString("LabelNewVersionAvailable", Nothing, Nothing, Nothing)
         ' Portable mode gets its own wording for the Yes action.
         If SyncOptions.pCurrentOptions.RunningInPortableMode Then
-            Me.Label1.Text = GetResourceString("Message0171_1", Nothing, Nothing, Nothing)
+            Me.QuestionLabel.Text = GetResourceString("Message0171_1", Nothing, Nothing, Nothing)
         Else
-            Me.Label1.Text = GetResourceString("Message0171_2", Nothing, Nothing, Nothing)
+            Me.QuestionLabel.Text = GetResourceString("Message0171_2", Nothing, Nothing, Nothing)
         End If
         Me.ButtonShowVersionText.Text = GetResourceString("LabelChanges", Nothing, Nothing, Nothing) & "..."
         Me.ButtonAnswerYes.Text = GetResourceString("LabelYes", Nothing, Nothing, Nothing)
@@ -46,7 +46,7 @@ Public Class NewVersionForm
     End Sub
 
     ' for moving the form
-    Private Sub PictureBoxEnhanced2_MouseDown(sender As Object, e As MouseEventArgs) Handles HeaderPictureBox.MouseDown, LabelHeader.MouseDown
+    Private Sub MoveForm_MouseDown(sender As Object, e As MouseEventArgs) Handles HeaderPictureBox.MouseDown, LabelHeader.MouseDown
 
         ' Only the left button starts a drag; MouseUp clears the flag for that button only.
         If e.Button = Windows.Forms.MouseButtons.Left Then
@@ -64,7 +64,7 @@ Public Class NewVersionForm
         End If
     End Sub
 
-    Private Sub PictureBoxEnhanced2_MouseUp(sender As Object, e As MouseEventArgs) Handles HeaderPictureBox.MouseUp, LabelHeader.MouseUp
+    Private Sub MoveForm_MouseUp(sender As Object, e As MouseEventArgs) Handles HeaderPictureBox.MouseUp, LabelHeader.MouseUp
         If e.Button = Windows.Forms.MouseButtons.Left Then
             MoveForm = False
         End If

@@ -3,21 +3,21 @@ Imports System.Windows.Forms
 Public Class PictureBoxEnhanced
     Inherits PictureBox
     Private mBorderColor As Drawing.Color = Nothing
-    Private tt As ToolTip
+    Private mToolTip As ToolTip
 
     ''' <summary>
     ''' Each control owns its own ToolTip, so RemoveAll below clears only this control's tip.
     ''' </summary>
     Public Sub New()
-        tt = New ToolTip()
+        mToolTip = New ToolTip()
     End Sub
 
     Public Sub SetToolTip(Text As String)
-        tt.SetToolTip(Me, Text)
+        mToolTip.SetToolTip(Me, Text)
     End Sub
 
     Public Sub RemoveToolTip()
-        tt.RemoveAll()
+        mToolTip.RemoveAll()
     End Sub
 
     Public Property BorderColor As Color

@@ -83,7 +83,7 @@ Public Class ProgressBarEx
     End Property
 
     Protected Overrides Sub OnPaint(pe As PaintEventArgs)
-        Dim mProgressRect As Rectangle = New Rectangle
+        Dim ProgressRect As Rectangle = New Rectangle
 
         If Not IsNothing(mBorderColor) Then
             ControlPaint.DrawBorder(pe.Graphics, ClientRectangle,
@@ -91,25 +91,25 @@ Public Class ProgressBarEx
         End If
 
         If Not IsNothing(mProgressValue) Then
-            mProgressRect = ClientRectangle
+            ProgressRect = ClientRectangle
             ' Inset by one pixel on each side so the fill stays inside the border drawn above.
-            mProgressRect.X += 1
-            mProgressRect.Y += 1
+            ProgressRect.X += 1
+            ProgressRect.Y += 1
             ' The fill is that share of the inner width, e.g. a width of 202 at 50 gives
             ' 200 * 50 / 100 = 100 pixels.
-            mProgressRect.Width = CInt((mProgressRect.Width - 2) * mProgressValue / 100)
-            mProgressRect.Height -= 2
+            ProgressRect.Width = CInt((ProgressRect.Width - 2) * mProgressValue / 100)
+            ProgressRect.Height -= 2
             Using ProgressBrush As New SolidBrush(mProgressColor)
-                pe.Graphics.FillRectangle(ProgressBrush, mProgressRect)
+                pe.Graphics.FillRectangle(ProgressBrush, ProgressRect)
             End Using
         End If
 
         If mShowProgressText And Not IsNothing(mProgressValue) And Not IsNothing(mProgressTextFont) Then
-            Using oStr As New StringFormat, TextBrush As New SolidBrush(mProgressTextColor)
-                oStr.Alignment = StringAlignment.Center
-                oStr.LineAlignment = StringAlignment.Center
+            Using TextFormat As New StringFormat, TextBrush As New SolidBrush(mProgressTextColor)
+                TextFormat.Alignment = StringAlignment.Center
+                TextFormat.LineAlignment = StringAlignment.Center
                 ' Drawn after the fill and centred both ways over the whole area, e.g. "50%".
-                pe.Graphics.DrawString(mProgressValue.ToString & "%", mProgressTextFont, TextBrush, ClientRectangle, oStr)
+                pe.Graphics.DrawString(mProgressValue.ToString & "%", mProgressTextFont, TextBrush, ClientRectangle, TextFormat)
             End Using
         End If
         ' Base painting runs last, so Paint handlers draw over the bar and text.

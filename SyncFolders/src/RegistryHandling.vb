@@ -13,7 +13,7 @@ Module RegistryHandling
 
         ReadRegistryStringValue = True
         Try
-            Dim RegHive As RegistryKey = SetParentKey(Hive)
+            Dim RegHive As RegistryKey = GetHiveKey(Hive)
             Using RegKey As RegistryKey = RegHive.OpenSubKey(Key)
                 ' A missing value still returns True. CStr turns non-string data into text, and a
                 ' failed conversion is caught as False.
@@ -32,7 +32,7 @@ Module RegistryHandling
 
         SetRegistryStringValue = True
         Try
-            Dim RegHive As RegistryKey = SetParentKey(Hive)
+            Dim RegHive As RegistryKey = GetHiveKey(Hive)
             ' Opens the key writable. SetValue adds the value if it is absent, stored as a string.
             Dim RegKey As RegistryKey = RegHive.OpenSubKey(Key, True)
             RegKey.SetValue(ValueName, NewValue)
@@ -53,7 +53,7 @@ Module RegistryHandling
         End If
 
         Try
-            Dim RegHive As RegistryKey = SetParentKey(Hive)
+            Dim RegHive As RegistryKey = GetHiveKey(Hive)
 
             RegHive.CreateSubKey(Key)
 
@@ -71,7 +71,7 @@ Module RegistryHandling
         DeleteRegistryValue = True
         Try
 
-            Dim RegHive As RegistryKey = SetParentKey(Hive)
+            Dim RegHive As RegistryKey = GetHiveKey(Hive)
             Dim RegKey As RegistryKey = RegHive.OpenSubKey(Key, True)
 
             ' With False, an absent value raises no error, so this still returns True.
@@ -91,7 +91,7 @@ Module RegistryHandling
         RegistryKeyExists = True
 
         Try
-            Dim RegHive As RegistryKey = SetParentKey(Hive)
+            Dim RegHive As RegistryKey = GetHiveKey(Hive)
             RegKey = RegHive.OpenSubKey(Key)
 
             ' OpenSubKey gives Nothing for a missing key, and access errors are caught, so both
@@ -109,7 +109,7 @@ Module RegistryHandling
 
     End Function
 
-    Private Function SetParentKey(Hive As RegistryHive) As RegistryKey
+    Private Function GetHiveKey(Hive As RegistryHive) As RegistryKey
         Select Case Hive
             Case RegistryHive.ClassesRoot
                 Return Registry.ClassesRoot

@@ -71,14 +71,14 @@ Namespace My
                     Info.Verb = "runas"
                     Info.Arguments = ""
                     For Each Item In My.Application.CommandLineArgs
-                        If CStr(Item).Contains(" ") Then Item = Chr(34) & Item & Chr(34)
+                        If Item.Contains(" ") Then Item = Chr(34) & Item & Chr(34)
                         Info.Arguments = Info.Arguments & Chr(32) & Item
                     Next
                     Info.Arguments = Info.Arguments & Chr(32) & "/second_start_as_administrator"
                     Info.FileName = System.Reflection.Assembly.GetEntryAssembly.Location
-                    Dim pID As New System.Diagnostics.Process
-                    pID.StartInfo = Info
-                    pID.Start()
+                    Dim AdminProcess As New System.Diagnostics.Process
+                    AdminProcess.StartInfo = Info
+                    AdminProcess.Start()
                     e.Cancel = True
                     Exit Sub
                 Catch ex As Exception
@@ -126,7 +126,7 @@ Namespace My
                 Return False
             End If
             For Each Item In My.Application.CommandLineArgs
-                If CStr(Item).ToLower = "/second_start_as_administrator" Then
+                If Item.ToLower = "/second_start_as_administrator" Then
                     Return False
                 End If
             Next
