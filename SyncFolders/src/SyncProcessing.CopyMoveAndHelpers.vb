@@ -173,13 +173,13 @@ Partial Module SyncProcessing
   ''' </summary>
   Public Sub AddErrorMessage(ByVal RuleNumber As String, ByVal ErrorMessage As String)
 
-    Dim ErrorMessageT As String
+    Dim PaddedRuleNumber As String
 
     ' The rule number is padded to 10 characters so messages line up. For example, "R1" becomes
     ' "R1" plus 8 spaces. PadRight does not shorten longer numbers.
-    ErrorMessageT = RuleNumber.PadRight(10, " "c)
+    PaddedRuleNumber = RuleNumber.PadRight(10, " "c)
 
-    ErrorMessage = ErrorMessageT & ErrorMessage
+    ErrorMessage = PaddedRuleNumber & ErrorMessage
 
     pFoundErrors.Add(ErrorMessage)
 
@@ -195,11 +195,11 @@ Partial Module SyncProcessing
   ''' </summary>
   Public Sub AddConflictMessage(ByVal RuleNumber As String, ByVal ConflictMessage As String)
 
-    Dim RuleNumberT As String
+    Dim PaddedRuleNumber As String
     Dim ConflictMessageT As String
 
-    RuleNumberT = RuleNumber.PadRight(10, " "c)
-    ConflictMessageT = RuleNumberT & ConflictMessage
+    PaddedRuleNumber = RuleNumber.PadRight(10, " "c)
+    ConflictMessageT = PaddedRuleNumber & ConflictMessage
 
     FoundConflicts.Add(ConflictMessageT)
 
@@ -453,11 +453,11 @@ Partial Module SyncProcessing
     End If
 
     Dim StreamReaderForRead As StreamReader
-    Dim ReadValueOld As String
+    Dim TmpLogFileText As String
     Dim ReadValue As String
     Try
       StreamReaderForRead = New StreamReader(FullFileNameTmpLogFile)
-      ReadValueOld = StreamReaderForRead.ReadToEnd()
+      TmpLogFileText = StreamReaderForRead.ReadToEnd()
       StreamReaderForRead.Close()
     Catch ex As System.Exception
       Exit Sub
@@ -524,7 +524,7 @@ Partial Module SyncProcessing
 
         ' The session log is placed in front of the existing log, so the newest entries come
         ' first.
-        ReadValue = ReadValueOld & ReadValue
+        ReadValue = TmpLogFileText & ReadValue
 
         ' Limit the file to a maximum length.
         If FileSizeReached Then
@@ -552,7 +552,7 @@ Partial Module SyncProcessing
             ' Each pass cuts off everything from the last ">" onward, trimming the oldest text at
             ' the end. It never cuts into the new session text plus 10 characters. When no such
             ' ">" is found it stops, and the file may stay above the limit.
-            If LastPositionOfBigger > 1 And LastPositionOfBigger > Len(ReadValueOld) + 10 Then
+            If LastPositionOfBigger > 1 And LastPositionOfBigger > Len(TmpLogFileText) + 10 Then
 
               ReadValue = Mid(ReadValue, 1, LastPositionOfBigger - 1)
 
@@ -714,7 +714,7 @@ Partial Module SyncProcessing
                                             ByRef ErrorMessage As String, ByRef ErrorType As COPY_MOVE_FILE_ERROR
                                             ) As Boolean
 
-    Dim RtlMoveError As Long
+    Dim MoveResult As Long
     Dim lpProgressRoutine As CopyProgressRoutine
     Dim FromFile As String
     Dim ToFile As String
@@ -730,7 +730,7 @@ Partial Module SyncProcessing
     ' The stopwatch is started and stopped but never reset here, so its time adds up across calls.
     CopyingProgressStopWatch.Start()
 
-    RtlMoveError = MoveFileWithProgress(FromFile,
+    MoveResult = MoveFileWithProgress(FromFile,
                                         ToFile,
                                         lpProgressRoutine,
                                         0,
@@ -739,7 +739,7 @@ Partial Module SyncProcessing
     CopyingProgressStopWatch.Stop()
 
     ' A nonzero return from the Win32 call means success.
-    If RtlMoveError <> 0 Then ' Move succeeded
+    If MoveResult <> 0 Then ' Move succeeded
 
       MoveFileWithProgressInfo = True
     Else ' Error, move is failed

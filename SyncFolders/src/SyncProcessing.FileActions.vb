@@ -117,20 +117,20 @@ Partial Module SyncProcessing
             ' decides, and any other setting gives a conflict.
             If CurrentFile.FileExistsInSyncDatabaseSource = True And CurrentFile.FileExistsInSyncDatabaseTarget = True Then
               'File has been deleted from target
-              Dim FileWasRenamed As Boolean = False
+              Dim FileWasChanged As Boolean = False
               Dim HashValueInSource As String = ""
               ' A size change counts as a change without reading the file. The stored hash is
               ' compared only for content comparison and only when one was recorded; otherwise the
               ' dates decide. If hashing fails, ErrorMessage is filled and the file is skipped
               ' with NoActionBecauseOfError.
               If CurrentFile.SizeSourceInSyncDatabase <> CurrentFile.SizeSource Then
-                FileWasRenamed = True
+                FileWasChanged = True
               Else
                 If CurrentRule.CompareFilesBy = COMPARE_FILE_OPTIONS.ByContent _
                     AndAlso CurrentFile.HashValueSourceInSyncDatabase <> "" Then
                   If Hashing.GetHashOfFile(CurrentFile.FullNameSource, Hashing.HashTypes.SHA1, HashValueInSource, ErrorMessage, CurrentWorker) = True Then
                     If HashValueInSource <> CurrentFile.HashValueSourceInSyncDatabase Then
-                      FileWasRenamed = True
+                      FileWasChanged = True
                     End If
                   Else
                     DetermineFileAction = FILE_ACTION.NoActionBecauseOfError
@@ -138,12 +138,12 @@ Partial Module SyncProcessing
                   End If
                 Else
                   If FileDatesDoMatch(CurrentFile.DateSource, CurrentFile.DateSourceInSyncDatabase) = False Then
-                    FileWasRenamed = True
+                    FileWasChanged = True
                   End If
                 End If
               End If
 
-              If FileWasRenamed = False Then
+              If FileWasChanged = False Then
                 DetermineFileAction = FILE_ACTION.DeleteSourceFile
               Else
                 Select Case CurrentRule.ActionSourceFileChangedTargetFileDeleted
@@ -202,16 +202,16 @@ Partial Module SyncProcessing
             ' rule setting or a conflict applies.
             If CurrentFile.FileExistsInSyncDatabaseSource = True And CurrentFile.FileExistsInSyncDatabaseTarget = True Then
               'File has been deleted from source
-              Dim FileWasRenamed As Boolean = False
+              Dim FileWasChanged As Boolean = False
               Dim HashValueInTarget As String = ""
               If CurrentFile.SizeTargetInSyncDatabase <> CurrentFile.SizeTarget Then
-                FileWasRenamed = True
+                FileWasChanged = True
               Else
                 If CurrentRule.CompareFilesBy = COMPARE_FILE_OPTIONS.ByContent _
                     AndAlso CurrentFile.HashValueTargetInSyncDatabase <> "" Then
                   If Hashing.GetHashOfFile(CurrentFile.FullNameTarget, Hashing.HashTypes.SHA1, HashValueInTarget, ErrorMessage, CurrentWorker) = True Then
                     If HashValueInTarget <> CurrentFile.HashValueTargetInSyncDatabase Then
-                      FileWasRenamed = True
+                      FileWasChanged = True
                     End If
                   Else
                     DetermineFileAction = FILE_ACTION.NoActionBecauseOfError
@@ -220,12 +220,12 @@ Partial Module SyncProcessing
 
                 Else
                   If FileDatesDoMatch(CurrentFile.DateTarget, CurrentFile.DateTargetInSyncDatabase) = False Then
-                    FileWasRenamed = True
+                    FileWasChanged = True
                   End If
                 End If
               End If
 
-              If FileWasRenamed = False Then
+              If FileWasChanged = False Then
                 DetermineFileAction = FILE_ACTION.DeleteTargetFile
               Else
                 Select Case CurrentRule.ActionSourceFileDeletedTargetFileChanged
@@ -627,7 +627,7 @@ Partial Module SyncProcessing
         ' OrElse matters here: when MoveFileToHistory succeeded the file is already gone, so
         ' DeleteNamedFile is not called. The last argument is True only for
         ' DeleteFilesToRecycleBin, so the other modes delete without the recycle bin.
-        If HistoryFileAlreadyDeleted = True OrElse DeleteNamedFile(FileToBeDeleted, ErrorMessage, IIf(CurrentRule.DeleteFilesAction = DELETE_FILES_ACTION.DeleteFilesToRecycleBin, True, False)) = True Then
+        If HistoryFileAlreadyDeleted = True OrElse DeleteNamedFile(FileToBeDeleted, ErrorMessage, CurrentRule.DeleteFilesAction = DELETE_FILES_ACTION.DeleteFilesToRecycleBin) = True Then
           FileDeletedSuccessfully = True
           TotalNumberOfFilesDeleted += 1
           ' The size counted is the length of the side being deleted: the source length for source
@@ -678,5 +678,3 @@ Partial Module SyncProcessing
   End Function
 
 End Module
-
-' End of SyncProcessing.vb

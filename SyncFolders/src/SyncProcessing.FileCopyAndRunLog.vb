@@ -54,7 +54,7 @@ Partial Module SyncProcessing
 
         Dim HashValueIfAvailable As String
         Dim RelativeFileName As String
-        Dim FullFileNameTargetFileName As String
+        Dim FullFileNameFromFile As String
         Dim FileSizeNeeded As Long
         Dim SourceOrTargetFolder As SynchronizationResult.SOURCE_OR_TARGET_FOLDER
 
@@ -66,27 +66,27 @@ Partial Module SyncProcessing
         If SyncAction = SynchronizationResult.SYNC_RESULT_ACTION.CreateTargetFile _
             Or SyncAction = SynchronizationResult.SYNC_RESULT_ACTION.SyncFileFromSourceToTarget Then
 
-            ' Despite its name, this is the file copied from: the source path for source-to-target
-            ' actions and the target path for the reverse.
-            FullFileNameTargetFileName = SourceFolder & "\" & ShortFileName
+            ' The file copied from: the source path for source-to-target actions and the target
+            ' path for the reverse.
+            FullFileNameFromFile = SourceFolder & "\" & ShortFileName
 
             FileSizeNeeded = SourceFileLength
             SourceOrTargetFolder = SynchronizationResult.SOURCE_OR_TARGET_FOLDER.SourceFolder
             ' Mid is 1-based and +2 skips the rule folder and its backslash. For example, with
             ' "C:\Data" (7 chars) and "C:\Data\Sub\a.txt", reading starts at 9 and gives
             ' "Sub\a.txt".
-            RelativeFileName = Mid(FullFileNameTargetFileName, CurrentRule.SourceFolder.Length + 2)
+            RelativeFileName = Mid(FullFileNameFromFile, CurrentRule.SourceFolder.Length + 2)
         ElseIf SyncAction = SynchronizationResult.SYNC_RESULT_ACTION.CreateSourceFile _
             Or SyncAction = SynchronizationResult.SYNC_RESULT_ACTION.SyncFileFromTargetToSource Then
 
             FileSizeNeeded = TargetFileLength
-            FullFileNameTargetFileName = TargetFolder & "\" & ShortFileName
+            FullFileNameFromFile = TargetFolder & "\" & ShortFileName
             SourceOrTargetFolder = SynchronizationResult.SOURCE_OR_TARGET_FOLDER.TargetFolder
-            RelativeFileName = Mid(FullFileNameTargetFileName, CurrentRule.TargetFolder.Length + 2)
+            RelativeFileName = Mid(FullFileNameFromFile, CurrentRule.TargetFolder.Length + 2)
         End If
 
         If CurrentRule.SyncLockedFiles = False Then
-            If FileIsLocked(FullFileNameTargetFileName) Then
+            If FileIsLocked(FullFileNameFromFile) Then
                 If UseSyncDatabase(CurrentRule) And CurrentSimulateOnly = False Then
                     CurrentSyncDatabase.SetFileInSourceDatabaseToExistsAfterProcessing(RelativeFileName)
                     CurrentSyncDatabase.SetFileInTargetDatabaseToExistsAfterProcessing(RelativeFileName)
@@ -122,7 +122,7 @@ Partial Module SyncProcessing
         If CurrentSimulateOnly Then
             SetMessageAndColorOfLastEntry("", "No Color")
 
-            If WriteToLogFile(True) Then StandardLogFileWriter.WriteLine(" " & GetResourceString("Message0086", FullFileNameTargetFileName))
+            If WriteToLogFile(True) Then StandardLogFileWriter.WriteLine(" " & GetResourceString("Message0086", FullFileNameFromFile))
             NumberOfFilesSynchronized += 1
             TotalNumberBytesSynchronized += FileSizeNeeded
             SynchronizeFile = True
@@ -137,9 +137,9 @@ Partial Module SyncProcessing
         ' The from-file's times and attributes come first and the destination's second, so the
         ' argument groups swap with the direction.
         If SourceOrTargetFolder = SynchronizationResult.SOURCE_OR_TARGET_FOLDER.SourceFolder Then
-            SynchronizeFile = SyncFile(FullFileNameTargetFileName, TargetFolder, ShortFileName, RelativeFileName, NewFileExists, FileSizeNeeded, ftCreationTimeSource, ftLastAccessTimeSource, AttributesSource, ftCreationTimeTarget, ftLastAccessTimeTarget, AttributesTarget, HashValueIfAvailable, ErrorMessage)
+            SynchronizeFile = SyncFile(FullFileNameFromFile, TargetFolder, ShortFileName, RelativeFileName, NewFileExists, FileSizeNeeded, ftCreationTimeSource, ftLastAccessTimeSource, AttributesSource, ftCreationTimeTarget, ftLastAccessTimeTarget, AttributesTarget, HashValueIfAvailable, ErrorMessage)
         ElseIf SourceOrTargetFolder = SynchronizationResult.SOURCE_OR_TARGET_FOLDER.TargetFolder Then
-            SynchronizeFile = SyncFile(FullFileNameTargetFileName, SourceFolder, ShortFileName, RelativeFileName, NewFileExists, FileSizeNeeded, ftCreationTimeTarget, ftLastAccessTimeTarget, AttributesTarget, ftCreationTimeSource, ftLastAccessTimeSource, AttributesSource, HashValueIfAvailable, ErrorMessage)
+            SynchronizeFile = SyncFile(FullFileNameFromFile, SourceFolder, ShortFileName, RelativeFileName, NewFileExists, FileSizeNeeded, ftCreationTimeTarget, ftLastAccessTimeTarget, AttributesTarget, ftCreationTimeSource, ftLastAccessTimeSource, AttributesSource, HashValueIfAvailable, ErrorMessage)
         End If
 
         If SynchronizeFile Then
@@ -150,7 +150,7 @@ Partial Module SyncProcessing
             If UseSyncDatabase(CurrentRule) Then
                 If StoreHashInDatabase() Then
                     If HashValueIfAvailable = "" Then
-                        HashValueIfAvailable = GetSHA1HashForFile(FullFileNameTargetFileName)
+                        HashValueIfAvailable = GetSHA1HashForFile(FullFileNameFromFile)
                     End If
                 Else
                     HashValueIfAvailable = ""
@@ -161,7 +161,7 @@ Partial Module SyncProcessing
                 CurrentSyncDatabase.AddSourceFileToDatabase(RelativeFileName, LastWriteDateUTC, FileSizeNeeded, HashValueIfAvailable)
             End If
 
-            SyncResultOperation = GetResourceString("Message0087", FullFileNameTargetFileName)
+            SyncResultOperation = GetResourceString("Message0087", FullFileNameFromFile)
             NumberOfFilesSynchronized += 1
             TotalNumberBytesSynchronized += FileSizeNeeded
         Else
@@ -169,8 +169,8 @@ Partial Module SyncProcessing
             ' the shorter text shown in the list.
             SyncErrorOccurred = True
             ErrorDescription = GetResourceString("Message0043", MessageWithoutDot(ErrorMessage))
-            SyncErrorOperation = GetResourceString("Message0088", FullFileNameTargetFileName, MessageWithoutDot(ErrorMessage))
-            SyncResultOperation = GetResourceString("Message0088", FullFileNameTargetFileName, MessageWithoutDot(ErrorMessage))
+            SyncErrorOperation = GetResourceString("Message0088", FullFileNameFromFile, MessageWithoutDot(ErrorMessage))
+            SyncResultOperation = GetResourceString("Message0088", FullFileNameFromFile, MessageWithoutDot(ErrorMessage))
             If UseSyncDatabase(CurrentRule) Then
                 CurrentSyncDatabase.SetFileInSourceDatabaseToExistsAfterProcessing(RelativeFileName)
                 CurrentSyncDatabase.SetFileInTargetDatabaseToExistsAfterProcessing(RelativeFileName)
@@ -217,7 +217,7 @@ Partial Module SyncProcessing
     ''' file cannot be created.
     ''' </summary>
     Private Function Initialization() As Boolean
-        Dim Message0054 As String
+        Dim ErrorMessage As String
 
         Initialization = True
 
@@ -242,9 +242,9 @@ Partial Module SyncProcessing
             Try
                 StandardLogFileWriter = New StreamWriter(FullFileNameTmpLogFile, False)
             Catch ex As Exception
-                Message0054 = GetResourceString("Message0054",
+                ErrorMessage = GetResourceString("Message0054",
                     MessageWithoutDot(ex.Message))
-                AddErrorMessage(CurrentRule.RuleNumber, Message0054)
+                AddErrorMessage(CurrentRule.RuleNumber, ErrorMessage)
                 Initialization = False
                 Return Initialization
             End Try
@@ -360,8 +360,8 @@ Partial Module SyncProcessing
         Dim FileNameInHistoryFolder As String
         Dim CopyMoveError As COPY_MOVE_FILE_ERROR
         Dim CopyMoveErrorRevert As COPY_MOVE_FILE_ERROR
-        Dim Err1 As String
-        Dim MyResult As Boolean
+        Dim RevertErrorMessage As String
+        Dim HashCalculated As Boolean
         Dim ErrorHashing As Boolean
         Dim ErrorOccurred As Boolean = False
         Dim MyLockedFile As LockedFile = Nothing
@@ -393,12 +393,12 @@ Partial Module SyncProcessing
             ' The source is hashed before anything in the destination folder changes, so a hashing
             ' failure leaves the destination untouched.
             If CurrentRule.VerifyResultWithHashing Then
-                MyResult = Hashing.GetHashOfFile(iFromFileName,
+                HashCalculated = Hashing.GetHashOfFile(iFromFileName,
                                                  CurrentRule.VerifyResultHashingMethod,
                                                  HashValueOriginalFile,
                                                  ErrorMessage,
                                                  CurrentWorker)
-                If MyResult = False Then
+                If HashCalculated = False Then
                     LogSpecial("Hash for file " & iFromFileName & " could not be calculated: " & ErrorMessage)
                     ErrorOccurred = True
                     Exit Try
@@ -423,7 +423,7 @@ Partial Module SyncProcessing
             'Delete file iFullFileNameToFile if it already exists.
             If SyncOptions.pCurrentOptions.CopyToTempFileBeforeOverwrite = False Then
                 If ToFileAlreadyExists Then
-                    If DeleteNamedFile(FullFileNameToFile, ErrorMessage, IIf(CurrentRule.DeleteFilesAction = DELETE_FILES_ACTION.DeleteFilesToRecycleBin, True, False)) = False Then
+                    If DeleteNamedFile(FullFileNameToFile, ErrorMessage, CurrentRule.DeleteFilesAction = DELETE_FILES_ACTION.DeleteFilesToRecycleBin) = False Then
                         LogSpecial("File " & FullFileNameToFile & " could not be deleted. Error: " & MessageWithDot(ErrorMessage))
                         ErrorOccurred = True
                         Exit Try
@@ -510,7 +510,7 @@ Partial Module SyncProcessing
             If SyncOptions.pCurrentOptions.CopyToTempFileBeforeOverwrite Then
 
                 If ToFileAlreadyExists Then
-                    If DeleteNamedFile(FullFileNameToFile, ErrorMessage, IIf(CurrentRule.DeleteFilesAction = DELETE_FILES_ACTION.DeleteFilesToRecycleBin, True, False)) = False Then
+                    If DeleteNamedFile(FullFileNameToFile, ErrorMessage, CurrentRule.DeleteFilesAction = DELETE_FILES_ACTION.DeleteFilesToRecycleBin) = False Then
                         LogSpecial("File " & FullFileNameToFile & " could not be deleted. Error: " & MessageWithDot(ErrorMessage))
                         ErrorOccurred = True
                         Exit Try
@@ -560,9 +560,9 @@ Partial Module SyncProcessing
 
                 If FileExists(FullFileNameTmpOut) Then
                     If DeleteNamedFileWithRetry(FullFileNameTmpOut,
-                                                ColonPositionInLog,
-                                                Err1) = False Then
-                        LogSpecial("REVERT Action 1: File " & FullFileNameTmpOut & " could not be deleted. Error: " & MessageWithDot(Err1))
+                                                30,
+                                                RevertErrorMessage) = False Then
+                        LogSpecial("REVERT Action 1: File " & FullFileNameTmpOut & " could not be deleted. Error: " & MessageWithDot(RevertErrorMessage))
                     Else
                         LogSpecial("REVERT Action 1: File " & FullFileNameTmpOut & " properly deleted.")
                     End If
@@ -575,9 +575,9 @@ Partial Module SyncProcessing
                     If FileExists(FullFileNameToFile) Then
                         LogSpecial("Due to errors the just created history file " & FileNameInHistoryFolder & " must be deleted.")
                         If DeleteNamedFileWithRetry(FileNameInHistoryFolder,
-                                                    ColonPositionInLog,
-                                                    Err1) = False Then
-                            LogSpecial("REVERT Action 2: File " & FileNameInHistoryFolder & " could not be deleted. Error: " & MessageWithDot(Err1))
+                                                    30,
+                                                    RevertErrorMessage) = False Then
+                            LogSpecial("REVERT Action 2: File " & FileNameInHistoryFolder & " could not be deleted. Error: " & MessageWithDot(RevertErrorMessage))
                         Else
                             LogSpecial("REVERT Action 2: File " & FileNameInHistoryFolder & " properly deleted.")
                         End If
@@ -585,9 +585,9 @@ Partial Module SyncProcessing
                         LogSpecial("Due to errors the just moved history file " & FileNameInHistoryFolder & " must be moved back.")
                         If MoveFileWithProgressInfo(FileNameInHistoryFolder,
                                                     FullFileNameToFile,
-                                                    Err1,
+                                                    RevertErrorMessage,
                                                     CopyMoveErrorRevert) = False Then
-                            LogSpecial("REVERT Action 2: File " & FileNameInHistoryFolder & " could not be moved back. Error: " & MessageWithDot(Err1))
+                            LogSpecial("REVERT Action 2: File " & FileNameInHistoryFolder & " could not be moved back. Error: " & MessageWithDot(RevertErrorMessage))
                         Else
                             LogSpecial("REVERT Action 2: File " & FileNameInHistoryFolder & " properly moved back.")
                         End If

@@ -26,7 +26,7 @@ Partial Module SyncProcessing
         End If
 
         LogSpecial("RemoveFilesFromHistory(...) executed for rule " & CurrentRule.RuleNumber & ". Action is " & CurrentRule.DeleteFilesAction & ".")
-        LogSpecial("History folder is " & CurrentRule.HistoryFolder.ToString & ".")
+        LogSpecial("History folder is " & CurrentRule.HistoryFolder & ".")
         LogSpecial("All files and folders before '" & CurrentRule.DeleteMovedFilesFromHistoryBefore.ToLongDateString & " " & CurrentRule.DeleteMovedFilesFromHistoryBefore.ToLongTimeString & "' will be removed.")
 
         Dim FoundFileOrFolderList As New List(Of FIND_RESULT_INFO)()
@@ -412,7 +412,7 @@ Partial Module SyncProcessing
         Dim FileName As String
         Dim ListViewItem As New ListViewItem
         Dim ListViewItemInformation As New LISTVIEW_ITEM_INFORMATION
-        Dim MayBeDeletedFileFoundInTargetFolder As Boolean = False
+        Dim IsDeleteAction As Boolean = False
         Dim SystemIconIsDefaultExeIcon As Boolean ' File name not used due to its default icon.
         Dim ExtensionFileIconFound As Integer = -1
         Dim IconForExtensionFileNameAlreadyFound As Boolean
@@ -467,7 +467,7 @@ Partial Module SyncProcessing
         ListViewItemInformation.IsError = IsError
 
         ' Initialize the ListView Items
-        MayBeDeletedFileFoundInTargetFolder = ((SyncAction = SynchronizationResult.SYNC_RESULT_ACTION.DeleteSourceFile) Or
+        IsDeleteAction = ((SyncAction = SynchronizationResult.SYNC_RESULT_ACTION.DeleteSourceFile) Or
                                                (SyncAction = SynchronizationResult.SYNC_RESULT_ACTION.DeleteSourceFileWithMove) Or
                                                (SyncAction = SynchronizationResult.SYNC_RESULT_ACTION.DeleteSourceFolder) Or
                                                (SyncAction = SynchronizationResult.SYNC_RESULT_ACTION.DeleteTargetFile) Or
@@ -478,7 +478,7 @@ Partial Module SyncProcessing
 
         ' Icons are looked up only for delete actions in a real run. Every other row keeps -1 for
         ' all three indexes.
-        If CurrentSimulateOnly = False And MayBeDeletedFileFoundInTargetFolder = True Then
+        If CurrentSimulateOnly = False And IsDeleteAction = True Then
 
             If UseSourceOrTargetForIcon = SynchronizationResult.SOURCE_OR_TARGET_FOLDER.SourceFolder Then
                 ' The file may be deleted in the source folder.

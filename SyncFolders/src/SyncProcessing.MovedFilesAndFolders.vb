@@ -25,7 +25,7 @@ Partial Module SyncProcessing
         Dim ErrorMessage As String
         Dim ErrorWithFileOrSubFolder As Boolean = False
         Dim NodeWithSourceFileOrTargetSubfolder As TreeNode = Nothing
-        Dim SourceFolderInfo As ReadFolderData.FOLDER_INFORMATION
+        Dim MirrorFolderInfo As ReadFolderData.FOLDER_INFORMATION
         Dim FileInfoWithMovedFile As ReadFolderData.FILE_INFORMATION
         Dim IndexOfMovedFile As Integer
         Dim IconIndexOfChangedFile As Integer = -1
@@ -55,16 +55,16 @@ Partial Module SyncProcessing
 
             ' Get the folder information (files and subfolders) to either delete or copy/move a file to the mirror 
             ' subfolder of the source folder.
-            SourceFolderInfo = CType(NodeWithSourceFileOrTargetSubfolder.Tag, ReadFolderData.FOLDER_INFORMATION)
+            MirrorFolderInfo = CType(NodeWithSourceFileOrTargetSubfolder.Tag, ReadFolderData.FOLDER_INFORMATION)
 
             ' The short name is passed in lower case. IndexOfMovedFile receives the position at
             ' which the updated entry is written back at the end.
-            If SyncLibrary.FileListContainsFile(SourceFolderInfo.Files,
+            If SyncLibrary.FileListContainsFile(MirrorFolderInfo.Files,
                                                 SyncLibrary.FileOrFolderWithoutPath(CurrentFileInfo.MirrorMovedFileName.ToLower),
                                                 IndexOfMovedFile) Then
 
                 ' File found in the folder of the other folder tree, get the respective array with the file information.
-                FileInfoWithMovedFile = SourceFolderInfo.Files(IndexOfMovedFile)
+                FileInfoWithMovedFile = MirrorFolderInfo.Files(IndexOfMovedFile)
             Else
 
                 ' File not found, this should not happen.
@@ -100,14 +100,14 @@ Partial Module SyncProcessing
                 TargetFileName &= FileInfoWithMovedFile.ShortNameSource
 
                 ' If the file should be created in a folder which does not exist in the target directory, create it.
-                If Not SourceFolderInfo.FolderExistsInTarget Then
+                If Not MirrorFolderInfo.FolderExistsInTarget Then
                     ' The new name takes the short name of the source copy, which is how a rename
                     ' is carried over. A missing parent folder is created first, and a failure
                     ' there is reported through ErrorWithFileOrSubFolder.
                     CreateNewFolder(SyncLibrary.GetPathFromFileOrFolderName(TargetFileName),
                                     SynchronizationResult.SOURCE_OR_TARGET_FOLDER.TargetFolder,
                                     NodeWithSourceFileOrTargetSubfolder,
-                                    SourceFolderInfo,
+                                    MirrorFolderInfo,
                                     ErrorWithFileOrSubFolder)
                 End If
 
@@ -119,14 +119,14 @@ Partial Module SyncProcessing
                     ' Do not consider a backslash in the folder name, if this is the target folder.
                     ' If there is a target file, its attributes and dates are different so the SYNC ACTION should not be "DoNothing".
                     AddEntryInCollection(FileInfoWithMovedFile.PrimaryKey, FileInfoWithMovedFile.ShortNameSource,
-                                         SourceFolderInfo.RelativeFolderName, SynchronizationResult.SYNC_RESULT_ACTION.CreateTargetFileWithMove,
+                                         MirrorFolderInfo.RelativeFolderName, SynchronizationResult.SYNC_RESULT_ACTION.CreateTargetFileWithMove,
                                          "",
                                          FileInfoWithMovedFile.SizeSource, FileInfoWithMovedFile.SizeTarget,
                                          FileInfoWithMovedFile.DateSource, FileInfoWithMovedFile.DateTarget,
                                          FileInfoWithMovedFile.SourceIsSymBolicLinkOrJunction, FileInfoWithMovedFile.TargetIsSymBolicLinkOrJunction,
                                          SynchronizationResult.SOURCE_OR_TARGET_FOLDER.SourceFolder,
-                                         -1, False, SourceFolderInfo.FolderIconIndex,
-                                         SourceFolderInfo.FolderSelectedIconIndex,
+                                         -1, False, MirrorFolderInfo.FolderIconIndex,
+                                         MirrorFolderInfo.FolderSelectedIconIndex,
                                          False, FileInfoWithMovedFile.FileExistsInSource,
                                          FileInfoWithMovedFile.FileExistsInTarget)
 
@@ -259,7 +259,7 @@ Partial Module SyncProcessing
                         ' Update file number in source folder to delete.
                         CurrentFolderInfo.NumberOfFilesTarget -= 1
                         ' Increment the number of files in the other folder tree.
-                        SourceFolderInfo.NumberOfFilesTarget += 1
+                        MirrorFolderInfo.NumberOfFilesTarget += 1
                     Else
 
                         ' Here the flag holds the result of the move. On failure the counts stay
@@ -280,7 +280,7 @@ Partial Module SyncProcessing
                             ' Update file number in source folder to delete.
                             CurrentFolderInfo.NumberOfFilesTarget -= 1
                             ' Increment the number of files in the other folder tree.
-                            SourceFolderInfo.NumberOfFilesTarget += 1
+                            MirrorFolderInfo.NumberOfFilesTarget += 1
 
                         End If
                     End If
@@ -316,13 +316,13 @@ Partial Module SyncProcessing
                 TargetFileName &= FileInfoWithMovedFile.ShortNameTarget
 
                 ' If the file should be created in a folder which does not exist in the source directory, create it.
-                If Not SourceFolderInfo.FolderExistsInSource Then
+                If Not MirrorFolderInfo.FolderExistsInSource Then
                     ' A missing folder on the source side is created first; a failure sets
                     ' ErrorWithFileOrSubFolder.
                     CreateNewFolder(SyncLibrary.GetPathFromFileOrFolderName(TargetFileName),
                                     SynchronizationResult.SOURCE_OR_TARGET_FOLDER.SourceFolder,
                                     NodeWithSourceFileOrTargetSubfolder,
-                                    SourceFolderInfo,
+                                    MirrorFolderInfo,
                                     ErrorWithFileOrSubFolder)
                 End If
 
@@ -332,14 +332,14 @@ Partial Module SyncProcessing
                     ' Show the file to create in the source folder.
                     ' Do not consider a backslash in the folder name, if this is the target folder.
                     AddEntryInCollection(FileInfoWithMovedFile.PrimaryKey, FileInfoWithMovedFile.ShortNameTarget,
-                                         SourceFolderInfo.RelativeFolderName, SynchronizationResult.SYNC_RESULT_ACTION.CreateSourceFileWithMove,
+                                         MirrorFolderInfo.RelativeFolderName, SynchronizationResult.SYNC_RESULT_ACTION.CreateSourceFileWithMove,
                                          "",
                                          FileInfoWithMovedFile.SizeSource, FileInfoWithMovedFile.SizeTarget,
                                          FileInfoWithMovedFile.DateSource, FileInfoWithMovedFile.DateTarget,
                                          FileInfoWithMovedFile.SourceIsSymBolicLinkOrJunction, FileInfoWithMovedFile.TargetIsSymBolicLinkOrJunction,
                                          SynchronizationResult.SOURCE_OR_TARGET_FOLDER.TargetFolder,
-                                         -1, False, SourceFolderInfo.FolderIconIndex,
-                                         SourceFolderInfo.FolderSelectedIconIndex,
+                                         -1, False, MirrorFolderInfo.FolderIconIndex,
+                                         MirrorFolderInfo.FolderSelectedIconIndex,
                                          False, FileInfoWithMovedFile.FileExistsInSource,
                                          FileInfoWithMovedFile.FileExistsInTarget)
 
@@ -457,7 +457,7 @@ Partial Module SyncProcessing
                         ' Update file number in source folder to delete.
                         CurrentFolderInfo.NumberOfFilesSource -= 1
                         ' Increment the number of files in the other folder tree.
-                        SourceFolderInfo.NumberOfFilesSource += 1
+                        MirrorFolderInfo.NumberOfFilesSource += 1
                     Else
 
                         ' On a failed move the counts stay unchanged, so the source folder still
@@ -478,7 +478,7 @@ Partial Module SyncProcessing
                             ' Update file number in source folder to delete.
                             CurrentFolderInfo.NumberOfFilesSource -= 1
                             ' Increment the number of files in the other folder tree.
-                            SourceFolderInfo.NumberOfFilesSource += 1
+                            MirrorFolderInfo.NumberOfFilesSource += 1
 
                         End If
 
@@ -504,10 +504,10 @@ Partial Module SyncProcessing
             FileInfoWithMovedFile.Action = FILE_ACTION.ActionAlreadyDone
             ' The updated entry is stored at the index found by the lookup. The folder information
             ' then goes back into the node's Tag, so the other tree sees the change.
-            SourceFolderInfo.Files(IndexOfMovedFile) = FileInfoWithMovedFile
+            MirrorFolderInfo.Files(IndexOfMovedFile) = FileInfoWithMovedFile
 
             ' Set the changed folder information for the other folder tree, thus the last move action for this file is the target one.
-            NodeWithSourceFileOrTargetSubfolder.Tag = SourceFolderInfo
+            NodeWithSourceFileOrTargetSubfolder.Tag = MirrorFolderInfo
 
         End If
     End Sub
@@ -523,13 +523,13 @@ Partial Module SyncProcessing
         ' Synchronizes a folder and all its subfolders, until end of tree or a folder with a filtered name is reached.
 
         Dim SourceFolderInfo As ReadFolderData.FOLDER_INFORMATION
-        Dim TargetFolderInfo As ReadFolderData.FOLDER_INFORMATION
+        Dim ParentFolderInfo As ReadFolderData.FOLDER_INFORMATION
         Dim WholeErrorMessage As String
 
         SourceFolderInfo = CType(CurrentFolder.Tag, ReadFolderData.FOLDER_INFORMATION)
         ' Holds the parent node's folder information. Only its subfolder counts change here, and
         ' it is written back at the end.
-        TargetFolderInfo = CType(CurrentFolder.Parent.Tag, ReadFolderData.FOLDER_INFORMATION)
+        ParentFolderInfo = CType(CurrentFolder.Parent.Tag, ReadFolderData.FOLDER_INFORMATION)
         WholeErrorMessage = ""
 
         Select Case SourceFolderInfo.Action
@@ -555,7 +555,7 @@ Partial Module SyncProcessing
                     SourceFolderInfo.FolderExistsInSource = False
                     ' The parent's subfolder count drops so the parent can pass the zero check
                     ' once its last subfolder is gone.
-                    TargetFolderInfo.NumberOfSubfoldersSource -= 1
+                    ParentFolderInfo.NumberOfSubfoldersSource -= 1
                     SourceFolderInfo.Action = FOLDER_ACTION.ActionAlreadyDone
                 End If
 
@@ -577,7 +577,7 @@ Partial Module SyncProcessing
                     SourceFolderInfo.FolderExistsInTarget = False
                     ' Same as for the source side: the parent's target subfolder count drops, so
                     ' the parent can be deleted once it is empty.
-                    TargetFolderInfo.NumberOfSubfoldersTarget -= 1
+                    ParentFolderInfo.NumberOfSubfoldersTarget -= 1
                     SourceFolderInfo.Action = FOLDER_ACTION.ActionAlreadyDone
                 End If
 
@@ -758,7 +758,7 @@ Partial Module SyncProcessing
         CurrentFolder.Tag = SourceFolderInfo
         ' Both folder informations are written back to the nodes. The parent's lowered subfolder
         ' count is what its own deletion check reads later.
-        CurrentFolder.Parent.Tag = TargetFolderInfo
+        CurrentFolder.Parent.Tag = ParentFolderInfo
 
     End Sub
 

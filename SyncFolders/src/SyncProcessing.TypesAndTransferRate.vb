@@ -309,7 +309,7 @@ Partial Module SyncProcessing
             ' be removed afterwards.
             HasWriteAccess = True 'Has write access.
             Dim ErrorMessage As String
-            If Not DeleteNamedFileWithRetry(DestinationFile, ColonPositionInLog, ErrorMessage, False) Then
+            If Not DeleteNamedFileWithRetry(DestinationFile, 30, ErrorMessage, False) Then
                 ' A failed cleanup is reported as a rule error only while a synchronization is
                 ' running.
                 If pCurrentlyProcessing Then
