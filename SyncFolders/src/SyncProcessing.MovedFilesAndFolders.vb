@@ -24,7 +24,7 @@ Partial Module SyncProcessing
         Dim HashValueTarget As String
         Dim ErrorMessage As String
         Dim ErrorWithFileOrSubFolder As Boolean = False
-        Dim NodeWithSourceFileOrTargetSubfolder As TreeNode = Nothing
+        Dim MirrorFolderNode As TreeNode = Nothing
         Dim MirrorFolderInfo As ReadFolderData.FOLDER_INFORMATION
         Dim FileInfoWithMovedFile As ReadFolderData.FILE_INFORMATION
         Dim IndexOfMovedFile As Integer
@@ -48,14 +48,14 @@ Partial Module SyncProcessing
         End If
 
         ' Get the node in the other folder tree which mirrors the current subfolder against the source and target folder.
-        NodeWithSourceFileOrTargetSubfolder = ReadFolderData.GetFolderNodeFromFolderTree(CurrentTree.Nodes.Item(0), RelativeMovedFolderName)
+        MirrorFolderNode = ReadFolderData.GetFolderNodeFromFolderTree(CurrentTree.Nodes.Item(0), RelativeMovedFolderName)
         ' If the mirror folder or file cannot be found, the flag stays set. No move, result entry
         ' or database change follows, and the mirror entry is not marked as done.
-        If Not IsNothing(NodeWithSourceFileOrTargetSubfolder) Then
+        If Not IsNothing(MirrorFolderNode) Then
 
             ' Get the folder information (files and subfolders) to either delete or copy/move a file to the mirror 
             ' subfolder of the source folder.
-            MirrorFolderInfo = CType(NodeWithSourceFileOrTargetSubfolder.Tag, ReadFolderData.FOLDER_INFORMATION)
+            MirrorFolderInfo = CType(MirrorFolderNode.Tag, ReadFolderData.FOLDER_INFORMATION)
 
             ' The short name is passed in lower case. IndexOfMovedFile receives the position at
             ' which the updated entry is written back at the end.
@@ -106,7 +106,7 @@ Partial Module SyncProcessing
                     ' there is reported through ErrorWithFileOrSubFolder.
                     CreateNewFolder(SyncLibrary.GetPathFromFileOrFolderName(TargetFileName),
                                     SynchronizationResult.SOURCE_OR_TARGET_FOLDER.TargetFolder,
-                                    NodeWithSourceFileOrTargetSubfolder,
+                                    MirrorFolderNode,
                                     MirrorFolderInfo,
                                     ErrorWithFileOrSubFolder)
                 End If
@@ -321,7 +321,7 @@ Partial Module SyncProcessing
                     ' ErrorWithFileOrSubFolder.
                     CreateNewFolder(SyncLibrary.GetPathFromFileOrFolderName(TargetFileName),
                                     SynchronizationResult.SOURCE_OR_TARGET_FOLDER.SourceFolder,
-                                    NodeWithSourceFileOrTargetSubfolder,
+                                    MirrorFolderNode,
                                     MirrorFolderInfo,
                                     ErrorWithFileOrSubFolder)
                 End If
@@ -507,7 +507,7 @@ Partial Module SyncProcessing
             MirrorFolderInfo.Files(IndexOfMovedFile) = FileInfoWithMovedFile
 
             ' Set the changed folder information for the other folder tree, thus the last move action for this file is the target one.
-            NodeWithSourceFileOrTargetSubfolder.Tag = MirrorFolderInfo
+            MirrorFolderNode.Tag = MirrorFolderInfo
 
         End If
     End Sub
@@ -522,70 +522,70 @@ Partial Module SyncProcessing
 
         ' Synchronizes a folder and all its subfolders, until end of tree or a folder with a filtered name is reached.
 
-        Dim SourceFolderInfo As ReadFolderData.FOLDER_INFORMATION
+        Dim CurrentFolderInfo As ReadFolderData.FOLDER_INFORMATION
         Dim ParentFolderInfo As ReadFolderData.FOLDER_INFORMATION
         Dim WholeErrorMessage As String
 
-        SourceFolderInfo = CType(CurrentFolder.Tag, ReadFolderData.FOLDER_INFORMATION)
+        CurrentFolderInfo = CType(CurrentFolder.Tag, ReadFolderData.FOLDER_INFORMATION)
         ' Holds the parent node's folder information. Only its subfolder counts change here, and
         ' it is written back at the end.
         ParentFolderInfo = CType(CurrentFolder.Parent.Tag, ReadFolderData.FOLDER_INFORMATION)
         WholeErrorMessage = ""
 
-        Select Case SourceFolderInfo.Action
+        Select Case CurrentFolderInfo.Action
 
             Case FOLDER_ACTION.DeleteSourceFolder
                 ' This reads as (A Or B) OrElse C, so DeleteOneFolder is called only when the
                 ' folder has no source files and no source subfolders left. Those counts drop
                 ' through moves out of the folder and through deleted child folders.
-                If SourceFolderInfo.NumberOfFilesSource <> 0 Or SourceFolderInfo.NumberOfSubfoldersSource <> 0 OrElse
-                   Not DeleteOneFolder(SourceFolderInfo, SynchronizationResult.SOURCE_OR_TARGET_FOLDER.SourceFolder) Then
+                If CurrentFolderInfo.NumberOfFilesSource <> 0 Or CurrentFolderInfo.NumberOfSubfoldersSource <> 0 OrElse
+                   Not DeleteOneFolder(CurrentFolderInfo, SynchronizationResult.SOURCE_OR_TARGET_FOLDER.SourceFolder) Then
                     ' Only real runs with a sync database keep the folder records. In a simulation
                     ' the database is not touched.
                     If Not CurrentSimulateOnly And SyncLibrary.UseSyncDatabase(CurrentRule) Then
                         ' Set the folder or file in folder source and target database to "not to delete" (don't change the field status).
-                        CurrentSyncDatabase.SetFolderInSourceDatabaseToExistsAfterProcessing(SourceFolderInfo.RelativeFolderName,
+                        CurrentSyncDatabase.SetFolderInSourceDatabaseToExistsAfterProcessing(CurrentFolderInfo.RelativeFolderName,
                                                                                              False)
-                        CurrentSyncDatabase.SetFolderInTargetDatabaseToExistsAfterProcessing(SourceFolderInfo.RelativeFolderName,
+                        CurrentSyncDatabase.SetFolderInTargetDatabaseToExistsAfterProcessing(CurrentFolderInfo.RelativeFolderName,
                                                                                              False)
                     End If
                 Else
                     ' After deletion the folder no longer exists on the source side.
                     ' ActionAlreadyDone makes the Select skip it if it is synchronized again.
-                    SourceFolderInfo.FolderExistsInSource = False
+                    CurrentFolderInfo.FolderExistsInSource = False
                     ' The parent's subfolder count drops so the parent can pass the zero check
                     ' once its last subfolder is gone.
                     ParentFolderInfo.NumberOfSubfoldersSource -= 1
-                    SourceFolderInfo.Action = FOLDER_ACTION.ActionAlreadyDone
+                    CurrentFolderInfo.Action = FOLDER_ACTION.ActionAlreadyDone
                 End If
 
             Case FOLDER_ACTION.DeleteTargetFolder
                 ' Same rule on the target side: the target file and subfolder counts must both be
                 ' zero before DeleteOneFolder is tried.
-                If SourceFolderInfo.NumberOfFilesTarget <> 0 Or SourceFolderInfo.NumberOfSubfoldersTarget <> 0 OrElse
-                   Not DeleteOneFolder(SourceFolderInfo, SynchronizationResult.SOURCE_OR_TARGET_FOLDER.TargetFolder) Then
+                If CurrentFolderInfo.NumberOfFilesTarget <> 0 Or CurrentFolderInfo.NumberOfSubfoldersTarget <> 0 OrElse
+                   Not DeleteOneFolder(CurrentFolderInfo, SynchronizationResult.SOURCE_OR_TARGET_FOLDER.TargetFolder) Then
                     If Not CurrentSimulateOnly And SyncLibrary.UseSyncDatabase(CurrentRule) Then
                         ' Set the folder or file in folder source and target database to "not to delete" (don't change the field status).
-                        CurrentSyncDatabase.SetFolderInSourceDatabaseToExistsAfterProcessing(SourceFolderInfo.RelativeFolderName,
+                        CurrentSyncDatabase.SetFolderInSourceDatabaseToExistsAfterProcessing(CurrentFolderInfo.RelativeFolderName,
                                                                                              False)
-                        CurrentSyncDatabase.SetFolderInTargetDatabaseToExistsAfterProcessing(SourceFolderInfo.RelativeFolderName,
+                        CurrentSyncDatabase.SetFolderInTargetDatabaseToExistsAfterProcessing(CurrentFolderInfo.RelativeFolderName,
                                                                                              False)
                     End If
                 Else
                     ' After deletion the folder no longer exists on the target side, and the
                     ' attribute update further down skips it.
-                    SourceFolderInfo.FolderExistsInTarget = False
+                    CurrentFolderInfo.FolderExistsInTarget = False
                     ' Same as for the source side: the parent's target subfolder count drops, so
                     ' the parent can be deleted once it is empty.
                     ParentFolderInfo.NumberOfSubfoldersTarget -= 1
-                    SourceFolderInfo.Action = FOLDER_ACTION.ActionAlreadyDone
+                    CurrentFolderInfo.Action = FOLDER_ACTION.ActionAlreadyDone
                 End If
 
             Case FOLDER_ACTION.NoAction
 
                 Dim SourceOrTargetFolder As SynchronizationResult.SOURCE_OR_TARGET_FOLDER
 
-                If SourceFolderInfo.FolderExistsInSource Then
+                If CurrentFolderInfo.FolderExistsInSource Then
                     ' Folder adopted.
                     SourceOrTargetFolder = SynchronizationResult.SOURCE_OR_TARGET_FOLDER.SourceFolder
                 Else
@@ -599,39 +599,39 @@ Partial Module SyncProcessing
                     ' Add the folder and its state to the history file.
                     ' Do not consider a backslash in the folder name, if this is the target folder.
                     ' Get the path with slash of the folder if the action is a real processing.
-                    If SourceFolderInfo.NoActionDueToUserInteraction Then
+                    If CurrentFolderInfo.NoActionDueToUserInteraction Then
 
                         If SourceOrTargetFolder = SynchronizationResult.SOURCE_OR_TARGET_FOLDER.SourceFolder Then
                             ' Add the folder which is in error in the source folder with the removed name prefix.
-                            AddEntryInCollection(SourceFolderInfo.PrimaryKey,
-                                                 SourceFolderInfo.ShortNameSource,
-                                                 SourceFolderInfo.RelativeFolderName, SynchronizationResult.SYNC_RESULT_ACTION.NoAction,
+                            AddEntryInCollection(CurrentFolderInfo.PrimaryKey,
+                                                 CurrentFolderInfo.ShortNameSource,
+                                                 CurrentFolderInfo.RelativeFolderName, SynchronizationResult.SYNC_RESULT_ACTION.NoAction,
                                                  "",
                                                  0, 0,
                                                  Nothing, Nothing,
-                                                 SourceFolderInfo.SourceIsSymBolicLinkOrJunction,
-                                                 SourceFolderInfo.TargetIsSymBolicLinkOrJunction,
+                                                 CurrentFolderInfo.SourceIsSymBolicLinkOrJunction,
+                                                 CurrentFolderInfo.TargetIsSymBolicLinkOrJunction,
                                                  SynchronizationResult.SOURCE_OR_TARGET_FOLDER.SourceFolder,
-                                                 -1, True, SourceFolderInfo.FolderIconIndex,
-                                                 SourceFolderInfo.FolderSelectedIconIndex,
-                                                 False, SourceFolderInfo.FolderExistsInSource,
-                                                 SourceFolderInfo.FolderExistsInTarget)
+                                                 -1, True, CurrentFolderInfo.FolderIconIndex,
+                                                 CurrentFolderInfo.FolderSelectedIconIndex,
+                                                 False, CurrentFolderInfo.FolderExistsInSource,
+                                                 CurrentFolderInfo.FolderExistsInTarget)
 
                         ElseIf SourceOrTargetFolder = SynchronizationResult.SOURCE_OR_TARGET_FOLDER.TargetFolder Then
                             ' Add the folder which is in error in the target folder with the appended name prefix.
-                            AddEntryInCollection(SourceFolderInfo.PrimaryKey,
-                                                 SourceFolderInfo.ShortNameTarget,
-                                                 SourceFolderInfo.RelativeFolderName, SynchronizationResult.SYNC_RESULT_ACTION.NoAction,
+                            AddEntryInCollection(CurrentFolderInfo.PrimaryKey,
+                                                 CurrentFolderInfo.ShortNameTarget,
+                                                 CurrentFolderInfo.RelativeFolderName, SynchronizationResult.SYNC_RESULT_ACTION.NoAction,
                                                  "",
                                                  0, 0,
                                                  Nothing, Nothing,
-                                                 SourceFolderInfo.SourceIsSymBolicLinkOrJunction,
-                                                 SourceFolderInfo.TargetIsSymBolicLinkOrJunction,
+                                                 CurrentFolderInfo.SourceIsSymBolicLinkOrJunction,
+                                                 CurrentFolderInfo.TargetIsSymBolicLinkOrJunction,
                                                  SynchronizationResult.SOURCE_OR_TARGET_FOLDER.TargetFolder,
-                                                 -1, True, SourceFolderInfo.FolderIconIndex,
-                                                 SourceFolderInfo.FolderSelectedIconIndex,
-                                                 False, SourceFolderInfo.FolderExistsInSource,
-                                                 SourceFolderInfo.FolderExistsInTarget)
+                                                 -1, True, CurrentFolderInfo.FolderIconIndex,
+                                                 CurrentFolderInfo.FolderSelectedIconIndex,
+                                                 False, CurrentFolderInfo.FolderExistsInSource,
+                                                 CurrentFolderInfo.FolderExistsInTarget)
 
                         End If
 
@@ -639,11 +639,11 @@ Partial Module SyncProcessing
                         If SyncLibrary.UseSyncDatabase(CurrentRule) Then
 
                             ' Set the folder or file in folder source and target database to "not to delete" (don't change the field status).
-                            CurrentSyncDatabase.SetFolderInSourceDatabaseToExistsAfterProcessing(SourceFolderInfo.RelativeFolderName,
+                            CurrentSyncDatabase.SetFolderInSourceDatabaseToExistsAfterProcessing(CurrentFolderInfo.RelativeFolderName,
                                                                                                  False)
                             ' Both databases keep the folder, so its files are not treated as
                             ' deleted.
-                            CurrentSyncDatabase.SetFolderInTargetDatabaseToExistsAfterProcessing(SourceFolderInfo.RelativeFolderName,
+                            CurrentSyncDatabase.SetFolderInTargetDatabaseToExistsAfterProcessing(CurrentFolderInfo.RelativeFolderName,
                                                                                                  False)
                         End If
                     Else
@@ -652,8 +652,8 @@ Partial Module SyncProcessing
                         If SyncLibrary.UseSyncDatabase(CurrentRule) Then
                             ' The folder exists on at least one side and was not held back, so it
                             ' is added to or updated in both databases.
-                            CurrentSyncDatabase.AddFolderToSourceDatabase(SourceFolderInfo.RelativeFolderName)
-                            CurrentSyncDatabase.AddFolderToTargetDatabase(SourceFolderInfo.RelativeFolderName)
+                            CurrentSyncDatabase.AddFolderToSourceDatabase(CurrentFolderInfo.RelativeFolderName)
+                            CurrentSyncDatabase.AddFolderToTargetDatabase(CurrentFolderInfo.RelativeFolderName)
                         End If
 
                         ' Set new folder attributes and dates in target folder, when the folder has been added.
@@ -663,24 +663,24 @@ Partial Module SyncProcessing
 
                             ' Adopt the folder dates, attributes and security.
                             SetAttributesAndDatesOfSynchronizedFolder(
-                                SourceFolderInfo.FullNameTarget,
-                                SourceFolderInfo.ftCreationTimeSource,
-                                SourceFolderInfo.ftLastWriteTimeSource,
-                                SourceFolderInfo.ftLastAccessTimeSource,
-                                SourceFolderInfo.AttributesSource,
-                                SourceFolderInfo.ftCreationTimeTarget,
-                                SourceFolderInfo.ftLastWriteTimeTarget,
-                                SourceFolderInfo.ftLastAccessTimeTarget,
-                                SourceFolderInfo.AttributesTarget)
+                                CurrentFolderInfo.FullNameTarget,
+                                CurrentFolderInfo.ftCreationTimeSource,
+                                CurrentFolderInfo.ftLastWriteTimeSource,
+                                CurrentFolderInfo.ftLastAccessTimeSource,
+                                CurrentFolderInfo.AttributesSource,
+                                CurrentFolderInfo.ftCreationTimeTarget,
+                                CurrentFolderInfo.ftLastWriteTimeTarget,
+                                CurrentFolderInfo.ftLastAccessTimeTarget,
+                                CurrentFolderInfo.AttributesTarget)
 
                             ' If there is a folder in the target folder which is different only by its case to a folder in the source folder, rename it.
-                            If SourceFolderInfo.ShortNameSource.ToLower = SourceFolderInfo.ShortNameTarget.ToLower And
-                                     SourceFolderInfo.ShortNameSource <> SourceFolderInfo.ShortNameTarget Then
+                            If CurrentFolderInfo.ShortNameSource.ToLower = CurrentFolderInfo.ShortNameTarget.ToLower And
+                                     CurrentFolderInfo.ShortNameSource <> CurrentFolderInfo.ShortNameTarget Then
 
                                 ' Rename the target folder case of the name of the source folder.
-                                If Not SyncLibrary.RenameFolder(SourceFolderInfo.FullNameTarget,
-                                                         SyncLibrary.FolderWithSlash(SyncLibrary.GetPathFromFileOrFolderName(SourceFolderInfo.FullNameTarget)) &
-                                                         SourceFolderInfo.ShortNameSource, WholeErrorMessage) Then
+                                If Not SyncLibrary.RenameFolder(CurrentFolderInfo.FullNameTarget,
+                                                         SyncLibrary.FolderWithSlash(SyncLibrary.GetPathFromFileOrFolderName(CurrentFolderInfo.FullNameTarget)) &
+                                                         CurrentFolderInfo.ShortNameSource, WholeErrorMessage) Then
                                     AddErrorMessage(CurrentRule.RuleNumber, WholeErrorMessage)
                                 End If
                             End If
@@ -701,24 +701,24 @@ Partial Module SyncProcessing
 
             ' FolderExistsInTarget is False after a target folder deletion above, so a deleted
             ' folder gets no dates. Folders kept back by user interaction are left as they are.
-            If SourceFolderInfo.FolderExistsInTarget And Not SourceFolderInfo.NoActionDueToUserInteraction Then
+            If CurrentFolderInfo.FolderExistsInTarget And Not CurrentFolderInfo.NoActionDueToUserInteraction Then
 
                 ' Set new folder attributes and dates in target folder, when the folder has been updated.
                 SetAttributesAndDatesOfSynchronizedFolder(
-                    SourceFolderInfo.FullNameTarget,
-                    SourceFolderInfo.ftCreationTimeSource,
-                    SourceFolderInfo.ftLastWriteTimeSource,
-                    SourceFolderInfo.ftLastAccessTimeSource,
-                    SourceFolderInfo.AttributesSource,
-                    SourceFolderInfo.ftCreationTimeTarget,
-                    SourceFolderInfo.ftLastWriteTimeTarget,
-                    SourceFolderInfo.ftLastAccessTimeTarget,
-                    SourceFolderInfo.AttributesTarget)
+                    CurrentFolderInfo.FullNameTarget,
+                    CurrentFolderInfo.ftCreationTimeSource,
+                    CurrentFolderInfo.ftLastWriteTimeSource,
+                    CurrentFolderInfo.ftLastAccessTimeSource,
+                    CurrentFolderInfo.AttributesSource,
+                    CurrentFolderInfo.ftCreationTimeTarget,
+                    CurrentFolderInfo.ftLastWriteTimeTarget,
+                    CurrentFolderInfo.ftLastAccessTimeTarget,
+                    CurrentFolderInfo.AttributesTarget)
             End If
 
             ' Delete only the overwritten or deleted files.
             ' If this is a history sub folder, check that it still exists.
-            If (SourceFolderInfo.RelativeFolderName > "" And
+            If (CurrentFolderInfo.RelativeFolderName > "" And
                 CurrentRule.DeleteFilesAction = SyncLibrary.DELETE_FILES_ACTION.DeleteTimeStampedFilesToFolder) Or
                (CurrentRule.DeleteFilesAction = SyncLibrary.DELETE_FILES_ACTION.DeleteFilesToTimeStampedSubFolder And
                 CurrentRule.TimeStampedHistorySubFolderExists) Then
@@ -732,10 +732,10 @@ Partial Module SyncProcessing
                 ' this gives "D:\History\Docs\Old".
                 If CurrentRule.DeleteFilesAction = SyncLibrary.DELETE_FILES_ACTION.DeleteTimeStampedFilesToFolder Then
                     ' Determine the history folder name for deleted or overwritten files for this source folder.
-                    BackupFolder = SyncLibrary.FolderWithSlash(CurrentRule.HistoryFolder) & SourceFolderInfo.RelativeFolderName
+                    BackupFolder = SyncLibrary.FolderWithSlash(CurrentRule.HistoryFolder) & CurrentFolderInfo.RelativeFolderName
                 Else
                     ' Determine the timestamped history subfolder for deleted or overwritten files for this source folder.
-                    BackupFolder = SyncLibrary.FolderWithSlash(CurrentRule.TimeStampedHistorySubFolder) & SourceFolderInfo.RelativeFolderName
+                    BackupFolder = SyncLibrary.FolderWithSlash(CurrentRule.TimeStampedHistorySubFolder) & CurrentFolderInfo.RelativeFolderName
                 End If
 
                 ' Set file dates and attributes in backup folder, if it exists.
@@ -743,19 +743,19 @@ Partial Module SyncProcessing
 
                     ' The history folder takes the target folder's dates and attributes.
                     ' FolderExistsInTarget is passed as it stands after any deletion above.
-                    CopyFolderDatesAndAttributes(SourceFolderInfo.FullNameTarget,
+                    CopyFolderDatesAndAttributes(CurrentFolderInfo.FullNameTarget,
                                                  BackupFolder,
-                                                 SourceFolderInfo.FolderExistsInTarget,
-                                                 SourceFolderInfo.ftCreationTimeTarget,
-                                                 SourceFolderInfo.ftLastAccessTimeTarget,
-                                                 SourceFolderInfo.ftLastWriteTimeTarget,
-                                                 SourceFolderInfo.AttributesTarget)
+                                                 CurrentFolderInfo.FolderExistsInTarget,
+                                                 CurrentFolderInfo.ftCreationTimeTarget,
+                                                 CurrentFolderInfo.ftLastAccessTimeTarget,
+                                                 CurrentFolderInfo.ftLastWriteTimeTarget,
+                                                 CurrentFolderInfo.AttributesTarget)
                 End If
             End If
         End If
 
         ' Update folder information.
-        CurrentFolder.Tag = SourceFolderInfo
+        CurrentFolder.Tag = CurrentFolderInfo
         ' Both folder informations are written back to the nodes. The parent's lowered subfolder
         ' count is what its own deletion check reads later.
         CurrentFolder.Parent.Tag = ParentFolderInfo
