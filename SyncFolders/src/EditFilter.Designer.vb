@@ -20,24 +20,24 @@ Partial Class EditFilter
     'NOTE: The following procedure is required by the Windows Form Designer
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
-        Me.TextBox1 = New System.Windows.Forms.TextBox
+        Me.TextBoxPatterns = New System.Windows.Forms.TextBox
         Me.OK_Button = New System.Windows.Forms.Button
         Me.Cancel_Button = New System.Windows.Forms.Button
         Me.SuspendLayout()
         '
-        'TextBox1
+        'TextBoxPatterns
         '
-        Me.TextBox1.AcceptsReturn = True
-        Me.TextBox1.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+        Me.TextBoxPatterns.AcceptsReturn = True
+        Me.TextBoxPatterns.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
                     Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.TextBox1.Location = New System.Drawing.Point(7, 7)
-        Me.TextBox1.Multiline = True
-        Me.TextBox1.Name = "TextBox1"
-        Me.TextBox1.ScrollBars = System.Windows.Forms.ScrollBars.Vertical
-        Me.TextBox1.Size = New System.Drawing.Size(335, 240)
-        Me.TextBox1.TabIndex = 0
-        Me.TextBox1.WordWrap = False
+        Me.TextBoxPatterns.Location = New System.Drawing.Point(7, 7)
+        Me.TextBoxPatterns.Multiline = True
+        Me.TextBoxPatterns.Name = "TextBoxPatterns"
+        Me.TextBoxPatterns.ScrollBars = System.Windows.Forms.ScrollBars.Vertical
+        Me.TextBoxPatterns.Size = New System.Drawing.Size(335, 240)
+        Me.TextBoxPatterns.TabIndex = 0
+        Me.TextBoxPatterns.WordWrap = False
         '
         'OK_Button
         '
@@ -67,7 +67,7 @@ Partial Class EditFilter
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.CancelButton = Me.Cancel_Button
         Me.ClientSize = New System.Drawing.Size(349, 285)
-        Me.Controls.Add(Me.TextBox1)
+        Me.Controls.Add(Me.TextBoxPatterns)
         Me.Controls.Add(Me.OK_Button)
         Me.Controls.Add(Me.Cancel_Button)
         Me.MaximizeBox = False
@@ -80,7 +80,7 @@ Partial Class EditFilter
         Me.PerformLayout()
 
     End Sub
-    Friend WithEvents TextBox1 As System.Windows.Forms.TextBox
+    Friend WithEvents TextBoxPatterns As System.Windows.Forms.TextBox
     Friend WithEvents OK_Button As System.Windows.Forms.Button
     Friend WithEvents Cancel_Button As System.Windows.Forms.Button
 End Class

@@ -1,6 +1,6 @@
 ''' <summary>
-''' Edits the patterns of a file name filter, one a line. The caller fills TextBox1 and the
-''' caption and reads TextBox1 back after OK.
+''' Edits the patterns of a file name filter, one a line. The caller fills TextBoxPatterns and the
+''' caption and reads TextBoxPatterns back after OK.
 ''' </summary>
 Public Class EditFilter
     Inherits System.Windows.Forms.Form
@@ -9,7 +9,7 @@ Public Class EditFilter
         OK_Button.Text = GetResourceString("LabelOK")
         Cancel_Button.Text = GetResourceString("LabelCancel")
         ' The text is not selected, so the cursor stands at its end, on the empty last line.
-        TextBox1.SelectionStart = TextBox1.Text.Length
+        TextBoxPatterns.SelectionStart = TextBoxPatterns.Text.Length
     End Sub
 
 End Class

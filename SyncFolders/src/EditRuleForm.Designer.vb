@@ -103,9 +103,9 @@ Partial Class EditRuleForm
         Me.RunCommandsAlsoDuringScan = New System.Windows.Forms.CheckBox
         Me.UseDefaultHistoryLocation = New System.Windows.Forms.CheckBox
         Me.LabelNoteCompareFilesByContent = New System.Windows.Forms.Label
-        Me.PictureBox1 = New System.Windows.Forms.PictureBox
-        Me.PictureBox3 = New System.Windows.Forms.PictureBox
-        Me.PictureBox2 = New System.Windows.Forms.PictureBox
+        Me.PictureBoxCopy = New System.Windows.Forms.PictureBox
+        Me.PictureBoxSynchronize = New System.Windows.Forms.PictureBox
+        Me.PictureBoxBackup = New System.Windows.Forms.PictureBox
         Me.LabelFilesChangedLastDays_2 = New System.Windows.Forms.Label
         Me.FilterFilesChangedLastDaysValue = New System.Windows.Forms.NumericUpDown
         Me.FilterFilesChangedLastDaysActive = New System.Windows.Forms.CheckBox
@@ -142,9 +142,9 @@ Partial Class EditRuleForm
         Me.GroupBoxComparison.SuspendLayout()
         CType(Me.MaxMB, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.DeleteMovedFilesAfterNumber, System.ComponentModel.ISupportInitialize).BeginInit()
-        CType(Me.PictureBox1, System.ComponentModel.ISupportInitialize).BeginInit()
-        CType(Me.PictureBox3, System.ComponentModel.ISupportInitialize).BeginInit()
-        CType(Me.PictureBox2, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.PictureBoxCopy, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.PictureBoxSynchronize, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.PictureBoxBackup, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.FilterFilesChangedLastDaysValue, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
         '
@@ -280,11 +280,11 @@ Partial Class EditRuleForm
         '
         'GroupBoxAction
         '
-        Me.GroupBoxAction.Controls.Add(Me.PictureBox1)
+        Me.GroupBoxAction.Controls.Add(Me.PictureBoxCopy)
         Me.GroupBoxAction.Controls.Add(Me.SyncTypeCopy)
-        Me.GroupBoxAction.Controls.Add(Me.PictureBox2)
+        Me.GroupBoxAction.Controls.Add(Me.PictureBoxBackup)
         Me.GroupBoxAction.Controls.Add(Me.SyncTypeBackup)
-        Me.GroupBoxAction.Controls.Add(Me.PictureBox3)
+        Me.GroupBoxAction.Controls.Add(Me.PictureBoxSynchronize)
         Me.GroupBoxAction.Controls.Add(Me.SyncTypeSynchronize)
         Me.GroupBoxAction.Controls.Add(Me.LabelSyncTypeExplanation)
         Me.GroupBoxAction.Location = New System.Drawing.Point(6, 164)
@@ -293,15 +293,15 @@ Partial Class EditRuleForm
         Me.GroupBoxAction.TabIndex = 1
         Me.GroupBoxAction.Text = "Action"
         '
-        'PictureBox1
+        'PictureBoxCopy
         '
-        Me.PictureBox1.BackColor = System.Drawing.Color.Transparent
-        Me.PictureBox1.Image = Global.SyncFolders.My.Resources.Resources.Rule_Copy_Normal.ToBitmap()
-        Me.PictureBox1.Location = New System.Drawing.Point(29, 26)
-        Me.PictureBox1.Name = "PictureBox1"
-        Me.PictureBox1.Size = New System.Drawing.Size(16, 16)
-        Me.PictureBox1.TabIndex = 0
-        Me.PictureBox1.TabStop = False
+        Me.PictureBoxCopy.BackColor = System.Drawing.Color.Transparent
+        Me.PictureBoxCopy.Image = Global.SyncFolders.My.Resources.Resources.Rule_Copy_Normal.ToBitmap()
+        Me.PictureBoxCopy.Location = New System.Drawing.Point(29, 26)
+        Me.PictureBoxCopy.Name = "PictureBoxCopy"
+        Me.PictureBoxCopy.Size = New System.Drawing.Size(16, 16)
+        Me.PictureBoxCopy.TabIndex = 0
+        Me.PictureBoxCopy.TabStop = False
         '
         'SyncTypeCopy
         '
@@ -313,15 +313,15 @@ Partial Class EditRuleForm
         Me.SyncTypeCopy.Text = "Copy"
         Me.SyncTypeCopy.UseVisualStyleBackColor = True
         '
-        'PictureBox2
+        'PictureBoxBackup
         '
-        Me.PictureBox2.BackColor = System.Drawing.Color.Transparent
-        Me.PictureBox2.Image = Global.SyncFolders.My.Resources.Resources.Rule_Backup_Normal.ToBitmap()
-        Me.PictureBox2.Location = New System.Drawing.Point(29, 56)
-        Me.PictureBox2.Name = "PictureBox2"
-        Me.PictureBox2.Size = New System.Drawing.Size(16, 16)
-        Me.PictureBox2.TabIndex = 2
-        Me.PictureBox2.TabStop = False
+        Me.PictureBoxBackup.BackColor = System.Drawing.Color.Transparent
+        Me.PictureBoxBackup.Image = Global.SyncFolders.My.Resources.Resources.Rule_Backup_Normal.ToBitmap()
+        Me.PictureBoxBackup.Location = New System.Drawing.Point(29, 56)
+        Me.PictureBoxBackup.Name = "PictureBoxBackup"
+        Me.PictureBoxBackup.Size = New System.Drawing.Size(16, 16)
+        Me.PictureBoxBackup.TabIndex = 2
+        Me.PictureBoxBackup.TabStop = False
         '
         'SyncTypeBackup
         '
@@ -333,15 +333,15 @@ Partial Class EditRuleForm
         Me.SyncTypeBackup.Text = "Backup"
         Me.SyncTypeBackup.UseVisualStyleBackColor = True
         '
-        'PictureBox3
+        'PictureBoxSynchronize
         '
-        Me.PictureBox3.BackColor = System.Drawing.Color.Transparent
-        Me.PictureBox3.Image = Global.SyncFolders.My.Resources.Resources.Rule_Synchronize_Normal.ToBitmap()
-        Me.PictureBox3.Location = New System.Drawing.Point(29, 86)
-        Me.PictureBox3.Name = "PictureBox3"
-        Me.PictureBox3.Size = New System.Drawing.Size(16, 16)
-        Me.PictureBox3.TabIndex = 4
-        Me.PictureBox3.TabStop = False
+        Me.PictureBoxSynchronize.BackColor = System.Drawing.Color.Transparent
+        Me.PictureBoxSynchronize.Image = Global.SyncFolders.My.Resources.Resources.Rule_Synchronize_Normal.ToBitmap()
+        Me.PictureBoxSynchronize.Location = New System.Drawing.Point(29, 86)
+        Me.PictureBoxSynchronize.Name = "PictureBoxSynchronize"
+        Me.PictureBoxSynchronize.Size = New System.Drawing.Size(16, 16)
+        Me.PictureBoxSynchronize.TabIndex = 4
+        Me.PictureBoxSynchronize.TabStop = False
         '
         'SyncTypeSynchronize
         '
@@ -1217,9 +1217,9 @@ Partial Class EditRuleForm
         Me.GroupBoxComparison.PerformLayout()
         CType(Me.MaxMB, System.ComponentModel.ISupportInitialize).EndInit()
         CType(Me.DeleteMovedFilesAfterNumber, System.ComponentModel.ISupportInitialize).EndInit()
-        CType(Me.PictureBox1, System.ComponentModel.ISupportInitialize).EndInit()
-        CType(Me.PictureBox3, System.ComponentModel.ISupportInitialize).EndInit()
-        CType(Me.PictureBox2, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.PictureBoxCopy, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.PictureBoxSynchronize, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.PictureBoxBackup, System.ComponentModel.ISupportInitialize).EndInit()
         CType(Me.FilterFilesChangedLastDaysValue, System.ComponentModel.ISupportInitialize).EndInit()
         Me.ResumeLayout(False)
 

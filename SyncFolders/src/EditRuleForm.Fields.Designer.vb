@@ -33,9 +33,9 @@ Partial Class EditRuleForm
     Friend WithEvents RunCommandsAlsoDuringScan As System.Windows.Forms.CheckBox
     Friend WithEvents UseDefaultHistoryLocation As System.Windows.Forms.CheckBox
     Friend WithEvents LabelNoteCompareFilesByContent As System.Windows.Forms.Label
-    Friend WithEvents PictureBox1 As System.Windows.Forms.PictureBox
-    Friend WithEvents PictureBox3 As System.Windows.Forms.PictureBox
-    Friend WithEvents PictureBox2 As System.Windows.Forms.PictureBox
+    Friend WithEvents PictureBoxCopy As System.Windows.Forms.PictureBox
+    Friend WithEvents PictureBoxSynchronize As System.Windows.Forms.PictureBox
+    Friend WithEvents PictureBoxBackup As System.Windows.Forms.PictureBox
     Friend WithEvents LabelFilesChangedLastDays_2 As System.Windows.Forms.Label
     Friend WithEvents FilterFilesChangedLastDaysValue As System.Windows.Forms.NumericUpDown
     Friend WithEvents FilterFilesChangedLastDaysActive As System.Windows.Forms.CheckBox

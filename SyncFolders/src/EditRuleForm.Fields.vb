@@ -34,14 +34,14 @@ Partial Public Class EditRuleForm
     End Sub
 
 
-    Private Sub FolderForTimeStampedFiles_Enter(sender As Object, e As EventArgs) Handles HistoryFolder.Enter
+    Private Sub HistoryFolder_Enter(sender As Object, e As EventArgs) Handles HistoryFolder.Enter
         ' The value saved here lets Leave skip the existence check when the user did not edit the
         ' path.
         OldFieldValue = HistoryFolder.Text
         HistoryFolder.SelectAll()
     End Sub
 
-    Private Sub FolderForTimeStampedFiles_Leave(sender As Object, e As EventArgs) Handles HistoryFolder.Leave
+    Private Sub HistoryFolder_Leave(sender As Object, e As EventArgs) Handles HistoryFolder.Leave
         'only check if needed (if changed in order to avoid an error message if i.e. a previous installed but deleted network share
         'does not exist 
         HistoryFolder.Text = Trim(FolderWithoutSlash(HistoryFolder.Text))
@@ -60,7 +60,7 @@ Partial Public Class EditRuleForm
         End If
     End Sub
 
-    Private Sub DeleteFilesPermanently_Clicked(sender As Object, e As EventArgs) Handles DeleteTimeStampedFilesToFolder.Click, DeleteFilesToTimeStampedFolder.Click, DeleteFilesPermanently.Click, DeleteFilesToRecycleBin.Click
+    Private Sub HandlingDeletedFiles_Click(sender As Object, e As EventArgs) Handles DeleteTimeStampedFilesToFolder.Click, DeleteFilesToTimeStampedFolder.Click, DeleteFilesPermanently.Click, DeleteFilesToRecycleBin.Click
         EnableDisableHistoryFields()
         ' Only the two time-stamped options use a history folder, so the default path is filled in
         ' only for them.
@@ -70,7 +70,7 @@ Partial Public Class EditRuleForm
     ''' <summary>
     ''' This handles Click, which a check box also raises from the keyboard, not CheckedChanged.
     ''' </summary>
-    Private Sub DeleteFilesFromHistory_CheckedChanged(sender As Object, e As EventArgs) Handles DeleteFilesFromHistory.Click
+    Private Sub DeleteFilesFromHistory_Click(sender As Object, e As EventArgs) Handles DeleteFilesFromHistory.Click
         EnableDisableHistoryFields()
     End Sub
 
@@ -113,13 +113,13 @@ Partial Public Class EditRuleForm
 
 
     ''' <summary>
-    ''' This handles Enter, not ValueChanged. Str puts a leading space before a positive number, so
+    ''' Str puts a leading space before a positive number, so
     ''' 30 gives " 30" with length 3, which covers every digit. Any failure is swallowed, so
     ''' entering the box never raises an error.
     ''' </summary>
-    Private Sub DeleteMovedFilesAfterNumber_ValueChanged(sender As Object, e As EventArgs) Handles DeleteMovedFilesAfterNumber.Enter
+    Private Sub DeleteMovedFilesAfterNumber_Enter(sender As Object, e As EventArgs) Handles DeleteMovedFilesAfterNumber.Enter
         Try
-            '28096 make sure full value is selected 
+            'make sure full value is selected 
             DeleteMovedFilesAfterNumber.Select(0, Len(Str(DeleteMovedFilesAfterNumber.Value)))
         Catch ex As Exception
         End Try
@@ -156,23 +156,23 @@ Partial Public Class EditRuleForm
             FilterFileShouldNotMatch.Width = FilterFileShouldMatch.Width
         End If
         'temp calculation to see if there is indent. labels need, so right label starts at same point 
-        Dim d As Double
-        Dim i As Integer
-        Dim i2 As Integer
-        i = GetEndPositionOfLongestControlInGroup(GroupBoxCopyConflicts, LabelCopyActionTargetFileNewerThanSourceFile, False)
-        i2 = GetEndPositionOfLongestControlInGroup(GroupBoxSyncConflicts, LabelActionSourceFileAddedTargetFileAdded, False)
+        Dim ComboLeft As Double
+        Dim CopyConflictsLabelEnd As Integer
+        Dim SyncConflictsLabelEnd As Integer
+        CopyConflictsLabelEnd = GetEndPositionOfLongestControlInGroup(GroupBoxCopyConflicts, LabelCopyActionTargetFileNewerThanSourceFile, False)
+        SyncConflictsLabelEnd = GetEndPositionOfLongestControlInGroup(GroupBoxSyncConflicts, LabelActionSourceFileAddedTargetFileAdded, False)
         ' The combo boxes of both conflict groups share one left edge, taken from the longer label
         ' of the two groups, so they line up. For example, label ends at 180 and 210 give a left
         ' of 225. Positions stay as designed only when neither label is measured.
-        If i + i2 > 0 Then
-            d = SyncLibrary.Max(i, i2)
-            d = d + 15 'some spaces extra between
-            CopyActionTargetFileNewerThanSourceFile.Left = d
+        If CopyConflictsLabelEnd + SyncConflictsLabelEnd > 0 Then
+            ComboLeft = SyncLibrary.Max(CopyConflictsLabelEnd, SyncConflictsLabelEnd)
+            ComboLeft = ComboLeft + 15 'some spaces extra between
+            CopyActionTargetFileNewerThanSourceFile.Left = ComboLeft
             CopyActionTargetFileNewerThanSourceFile.Width = GroupBoxCopyConflicts.Width - CopyActionTargetFileNewerThanSourceFile.Left - 8
-            ActionSourceFileAddedTargetFileAdded.Left = d
-            ActionSourceFileChangedTargetFileChanged.Left = d
-            ActionSourceFileDeletedTargetFileChanged.Left = d
-            ActionSourceFileChangedTargetFileDeleted.Left = d
+            ActionSourceFileAddedTargetFileAdded.Left = ComboLeft
+            ActionSourceFileChangedTargetFileChanged.Left = ComboLeft
+            ActionSourceFileDeletedTargetFileChanged.Left = ComboLeft
+            ActionSourceFileChangedTargetFileDeleted.Left = ComboLeft
 
             ActionSourceFileAddedTargetFileAdded.Width = CopyActionTargetFileNewerThanSourceFile.Width
             ActionSourceFileChangedTargetFileChanged.Width = CopyActionTargetFileNewerThanSourceFile.Width
@@ -220,19 +220,19 @@ Partial Public Class EditRuleForm
         FilterIncludeHidden.Location = New Point(FilterIncludeSystem.Location.X + FilterIncludeSystem.Width + Extra, FilterIncludeHidden.Location.Y)
 
         'assume about 80 is wide enough
-        Dim Width As Integer = 80
+        Dim CaptionWidth As Integer = 80
         ' Both buttons get the width of the wider translated caption, and never less than 80.
-        Width = Math.Max(TextRenderer.MeasureText(GetResourceString("LabelPreviousRule", Nothing, Nothing, Nothing), ButtonPreviousRule.Font).Width, Width)
-        Width = Math.Max(TextRenderer.MeasureText(GetResourceString("LabelNextRule", Nothing, Nothing, Nothing), ButtonNextRule.Font).Width, Width)
+        CaptionWidth = Math.Max(TextRenderer.MeasureText(GetResourceString("LabelPreviousRule", Nothing, Nothing, Nothing), ButtonPreviousRule.Font).Width, CaptionWidth)
+        CaptionWidth = Math.Max(TextRenderer.MeasureText(GetResourceString("LabelNextRule", Nothing, Nothing, Nothing), ButtonNextRule.Font).Width, CaptionWidth)
         ' Padding.Size.Width already adds left and right padding, and it is doubled here. For
         ' example, text 95 wide with padding 3+3 gives 95 + 12 + 12 = 119.
-        Dim w2 As Integer = Width + 2 * ButtonPreviousRule.Padding.Size.Width + 12 '12 extra to be safe
+        Dim ButtonWidth As Integer = CaptionWidth + 2 * ButtonPreviousRule.Padding.Size.Width + 12 '12 extra to be safe
         ' The gap must be read before the buttons are resized, because ButtonPreviousRule.Right
         ' changes on the next line. Next is then placed one button width plus the original gap to
         ' the right.
         Extra = ButtonNextRule.Left - ButtonPreviousRule.Right
-        ButtonPreviousRule.Width = w2
-        ButtonNextRule.Width = w2
+        ButtonPreviousRule.Width = ButtonWidth
+        ButtonNextRule.Width = ButtonWidth
         ButtonNextRule.Location = New Point(ButtonPreviousRule.Location.X + ButtonPreviousRule.Width + Extra, ButtonNextRule.Location.Y)
     End Sub
 
@@ -258,7 +258,7 @@ Partial Public Class EditRuleForm
         LabelNoteCompareFilesByContent.Visible = CompareFilesByContent.Checked
     End Sub
 
-    Private Sub FilterFilesChangedLastDaysChecked_CheckedChanged(sender As Object, e As EventArgs) Handles FilterFilesChangedLastDaysActive.CheckedChanged
+    Private Sub FilterFilesChangedLastDaysActive_CheckedChanged(sender As Object, e As EventArgs) Handles FilterFilesChangedLastDaysActive.CheckedChanged
         EnableDisableFilterFields()
     End Sub
 
@@ -294,7 +294,7 @@ Partial Public Class EditRuleForm
             TextBoxToChange = FilterFileShouldNotMatch
             CaptionText = LinkLabelFilterFileShouldNotMatch.Text
         End If
-        EditFilterForm.TextBox1.Text = ""
+        EditFilterForm.TextBoxPatterns.Text = ""
         If TextBoxToChange.Text > "" Then
             ' Splits on both "|" and ":", so a colon inside a pattern is read as a separator and
             ' the parts show as separate lines. For example, "*.tmp | *.bak" becomes two lines,
@@ -302,24 +302,24 @@ Partial Public Class EditRuleForm
             Temp = TextBoxToChange.Text.Split(New String() {"|", ":"}, StringSplitOptions.RemoveEmptyEntries)
             For i = 0 To Temp.Length - 1
                 If Trim(Temp(i)) > "" Then
-                    If i > 0 Then EditFilterForm.TextBox1.Text = EditFilterForm.TextBox1.Text + vbCrLf
-                    EditFilterForm.TextBox1.Text = EditFilterForm.TextBox1.Text + Trim(Temp(i))
+                    If i > 0 Then EditFilterForm.TextBoxPatterns.Text = EditFilterForm.TextBoxPatterns.Text + vbCrLf
+                    EditFilterForm.TextBoxPatterns.Text = EditFilterForm.TextBoxPatterns.Text + Trim(Temp(i))
                 End If
             Next
             ' Ends the list with a line break, so text typed at the end starts a new entry on its
             ' own line.
-            If EditFilterForm.TextBox1.Text <> "" Then EditFilterForm.TextBox1.Text = EditFilterForm.TextBox1.Text + vbCrLf
+            If EditFilterForm.TextBoxPatterns.Text <> "" Then EditFilterForm.TextBoxPatterns.Text = EditFilterForm.TextBoxPatterns.Text + vbCrLf
         End If
         EditFilterForm.StartPosition = FormStartPosition.CenterParent
         EditFilterForm.Text = CaptionText
         EditFilterForm.ShowDialog(Me)
         If EditFilterForm.DialogResult = Windows.Forms.DialogResult.OK Then
             TextBoxToChange.Text = ""
-            If EditFilterForm.TextBox1.Text > "" Then
+            If EditFilterForm.TextBoxPatterns.Text > "" Then
                 ' Line breaks, "|" and ":" all separate entries here. They are joined back with "
                 ' | ", so "*.tmp", new line, "*.bak", new line gives "*.tmp | *.bak". If the
                 ' dialog is cancelled, the box keeps its old text.
-                Temp = EditFilterForm.TextBox1.Text.Split(New String() {vbCrLf, vbLf, "|", ":"}, StringSplitOptions.RemoveEmptyEntries)
+                Temp = EditFilterForm.TextBoxPatterns.Text.Split(New String() {vbCrLf, vbLf, "|", ":"}, StringSplitOptions.RemoveEmptyEntries)
                 For i = 0 To Temp.Length - 1
                     If Trim(Temp(i)) > "" Then
                         If i > 0 Then TextBoxToChange.Text = TextBoxToChange.Text + " | "

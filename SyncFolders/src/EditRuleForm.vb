@@ -52,7 +52,7 @@ Partial Public Class EditRuleForm
         ' captions start to the right of the picture. FillSpaces already holds two spaces, so the
         ' result is CountChar + 2 spaces. With a space 4 px wide and a picture 30 px wide,
         ' CountChar stops at 8 (8 * 4 = 32 ≥ 30), giving 10 spaces.
-        While (CountChar * SpaceWidth) < PictureBox1.Width
+        While (CountChar * SpaceWidth) < PictureBoxCopy.Width
             CountChar = CountChar + 1
             FillSpaces = FillSpaces & " "
         End While
@@ -238,8 +238,7 @@ Partial Public Class EditRuleForm
         End With
     End Function
 
-    ' These are the same for Easy filters and Expert filters.
-    Private Sub LinkLabelEasyFolderFilter_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles LinkLabelFolderFilter.LinkClicked
+    Private Sub LinkLabelFolderFilter_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles LinkLabelFolderFilter.LinkClicked
         ' The folder filter lists subfolders, so it is refused while subfolders are excluded.
         If Not IncludeSubFolders.Checked Then
             MsgBoxEx(GetResourceString("Message0168"), MsgBoxStyle.Information)
@@ -372,10 +371,10 @@ Partial Public Class EditRuleForm
         EnableDisableSubFolderFields()
     End Sub
 
-    Private Sub RuleName_Enter(sender As Object, e As System.EventArgs) Handles RuleDescription.Enter
+    Private Sub RuleDescription_Enter(sender As Object, e As System.EventArgs) Handles RuleDescription.Enter
         RuleDescription.SelectAll()
     End Sub
-    Private Sub RuleName_TextChanged(sender As Object, e As System.EventArgs) Handles RuleDescription.TextChanged
+    Private Sub RuleDescription_TextChanged(sender As Object, e As System.EventArgs) Handles RuleDescription.TextChanged
         SetWindowText()
     End Sub
 

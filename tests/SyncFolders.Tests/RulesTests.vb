@@ -44,10 +44,10 @@ Public Class RulesTests
                         Editor.SyncTypeBackup.Checked = True
                         Editor.FilterFoldersSkipSubfoldersActive.Checked = True
                         CallPrivate(Editor, "LinkFileFilter_LinkClicked", Editor.LinkLabelFilterFileShouldMatch, Nothing)
-                        CallPrivate(Editor, "LinkLabelEasyFolderFilter_LinkClicked", Editor.LinkLabelFolderFilter, Nothing)
+                        CallPrivate(Editor, "LinkLabelFolderFilter_LinkClicked", Editor.LinkLabelFolderFilter, Nothing)
                         Editor.OK_Button.PerformClick()
                     ElseIf TypeOf Dialog Is EditFilter Then
-                        CType(Dialog, EditFilter).TextBox1.Text = "*.txt" & vbLf & "*.doc"
+                        CType(Dialog, EditFilter).TextBoxPatterns.Text = "*.txt" & vbLf & "*.doc"
                         CType(Dialog, EditFilter).OK_Button.PerformClick()
                     ElseIf TypeOf Dialog Is FolderFilterForm Then
                         CType(Dialog, FolderFilterForm).ComShowTree.PerformClick()
