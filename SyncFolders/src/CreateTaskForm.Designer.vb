@@ -69,7 +69,7 @@ Partial Class CreateTaskForm
     Me.OKButton = New System.Windows.Forms.Button()
     Me.OpenFileDialog1 = New System.Windows.Forms.OpenFileDialog()
     Me.TabControl1 = New System.Windows.Forms.TabControl()
-    Me.TabPage1 = New System.Windows.Forms.TabPage()
+    Me.TabGeneral = New System.Windows.Forms.TabPage()
     Me.GroupBoxRunTimes = New System.Windows.Forms.GroupBox()
     Me.TextBoxNextRunTime = New System.Windows.Forms.TextBox()
     Me.TextBoxLastRunTime = New System.Windows.Forms.TextBox()
@@ -83,7 +83,7 @@ Partial Class CreateTaskForm
     CType(Me.WeekOccurrence, System.ComponentModel.ISupportInitialize).BeginInit()
     CType(Me.DayOccurrence, System.ComponentModel.ISupportInitialize).BeginInit()
     Me.TabControl1.SuspendLayout()
-    Me.TabPage1.SuspendLayout()
+    Me.TabGeneral.SuspendLayout()
     Me.GroupBoxRunTimes.SuspendLayout()
     Me.GroupBoxGeneral.SuspendLayout()
     Me.Triggers.SuspendLayout()
@@ -574,7 +574,7 @@ Partial Class CreateTaskForm
     Me.TabControl1.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
                 Or System.Windows.Forms.AnchorStyles.Left) _
                 Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-    Me.TabControl1.Controls.Add(Me.TabPage1)
+    Me.TabControl1.Controls.Add(Me.TabGeneral)
     Me.TabControl1.Controls.Add(Me.Triggers)
     Me.TabControl1.Location = New System.Drawing.Point(7, 7)
     Me.TabControl1.Name = "TabControl1"
@@ -582,17 +582,17 @@ Partial Class CreateTaskForm
     Me.TabControl1.Size = New System.Drawing.Size(555, 324)
     Me.TabControl1.TabIndex = 11
     '
-    'TabPage1
+    'TabGeneral
     '
-    Me.TabPage1.Controls.Add(Me.GroupBoxRunTimes)
-    Me.TabPage1.Controls.Add(Me.GroupBoxGeneral)
-    Me.TabPage1.Location = New System.Drawing.Point(4, 22)
-    Me.TabPage1.Name = "TabPage1"
-    Me.TabPage1.Padding = New System.Windows.Forms.Padding(3)
-    Me.TabPage1.Size = New System.Drawing.Size(547, 298)
-    Me.TabPage1.TabIndex = 0
-    Me.TabPage1.Text = "General"
-    Me.TabPage1.UseVisualStyleBackColor = True
+    Me.TabGeneral.Controls.Add(Me.GroupBoxRunTimes)
+    Me.TabGeneral.Controls.Add(Me.GroupBoxGeneral)
+    Me.TabGeneral.Location = New System.Drawing.Point(4, 22)
+    Me.TabGeneral.Name = "TabGeneral"
+    Me.TabGeneral.Padding = New System.Windows.Forms.Padding(3)
+    Me.TabGeneral.Size = New System.Drawing.Size(547, 298)
+    Me.TabGeneral.TabIndex = 0
+    Me.TabGeneral.Text = "General"
+    Me.TabGeneral.UseVisualStyleBackColor = True
     '
     'GroupBoxRunTimes
     '
@@ -694,7 +694,7 @@ Partial Class CreateTaskForm
     CType(Me.WeekOccurrence, System.ComponentModel.ISupportInitialize).EndInit()
     CType(Me.DayOccurrence, System.ComponentModel.ISupportInitialize).EndInit()
     Me.TabControl1.ResumeLayout(False)
-    Me.TabPage1.ResumeLayout(False)
+    Me.TabGeneral.ResumeLayout(False)
     Me.GroupBoxRunTimes.ResumeLayout(False)
     Me.GroupBoxRunTimes.PerformLayout()
     Me.GroupBoxGeneral.ResumeLayout(False)
@@ -749,7 +749,7 @@ Partial Class CreateTaskForm
   Friend WithEvents LabelLastRunTime As System.Windows.Forms.Label
   Friend WithEvents LabelNextRunTime As System.Windows.Forms.Label
   Friend WithEvents TabControl1 As System.Windows.Forms.TabControl
-  Friend WithEvents TabPage1 As System.Windows.Forms.TabPage
+  Friend WithEvents TabGeneral As System.Windows.Forms.TabPage
   Friend WithEvents Triggers As System.Windows.Forms.TabPage
   Friend WithEvents GroupBoxRunTimes As System.Windows.Forms.GroupBox
   Friend WithEvents GroupBoxGeneral As System.Windows.Forms.GroupBox

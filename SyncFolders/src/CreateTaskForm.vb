@@ -190,7 +190,7 @@ Public Class CreateTaskForm
     Saturday.Location = New Point(Friday.Left + eWidth + 10, Saturday.Location.Y)
   End Sub
 
-  Private Sub AddTaskForm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
+  Private Sub CreateTaskForm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
     ' Make NextRunTime and LastRunTime wide enough according to language
     Dim eSize As Size = System.Windows.Forms.TextRenderer.MeasureText(Now.ToString, TextBoxLastRunTime.Font)
     TextBoxLastRunTime.Width = eSize.Width + 16
@@ -299,7 +299,7 @@ Public Class CreateTaskForm
     HandleTriggerAtStartUp()
   End Sub
 
-  Private Sub AddTaskForm_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
+  Private Sub CreateTaskForm_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
     ' Shown runs after Load has set the radios and after the caller has set
     ' AllowedToChangeFileName.
     EnableAndDisableFields()
@@ -320,7 +320,7 @@ Public Class CreateTaskForm
     CurrentTaskDefinition.Triggers.AddNew(TaskTriggerType.Daily)
 
     ' The label number comes from the item count at the time of adding.
-    sTriggerName = GetResourceString("LabelTrigger", Nothing, Nothing, Nothing) & " " & (Val(TriggersCombobox.Items.Count) + 1).ToString
+    sTriggerName = GetResourceString("LabelTrigger", Nothing, Nothing, Nothing) & " " & (TriggersCombobox.Items.Count + 1).ToString
     TriggersCombobox.Items.Add(sTriggerName)
     TriggersCombobox.SelectedIndex = TriggersCombobox.Items.Count - 1
 
@@ -576,7 +576,7 @@ Public Class CreateTaskForm
     ' shows as Maximum with index 2, so saving without changes gives zero again.
     If DurationIsIndefinetly And RepeatTask Then
       ToDurationValue = CInt(RepeatDuration.Maximum)
-      SelectedDurationTypeIndex = 2
+      SelectedDurationTypeIndex = EnumTimeTypes.Days
     ElseIf FromTimeSpanDuration.Days = FromTimeSpanDuration.TotalDays Then ' a whole number of days?
       ToDurationValue = CInt(Min(FromTimeSpanDuration.Days, RepeatDuration.Maximum))
       SelectedDurationTypeIndex = EnumTimeTypes.Days
@@ -588,7 +588,7 @@ Public Class CreateTaskForm
       SelectedDurationTypeIndex = EnumTimeTypes.Minutes
     Else
       ToDurationValue = 1
-      SelectedDurationTypeIndex = 2
+      SelectedDurationTypeIndex = EnumTimeTypes.Days
     End If
 
   End Sub
@@ -601,7 +601,7 @@ Public Class CreateTaskForm
 
     If Not WindowsXPOrLower() And _
         CDec(FromDurationValue) = RepeatDuration.Maximum And _
-        FromRepeatDurationTimeType.SelectedIndex = 2 Then
+        FromRepeatDurationTimeType.SelectedIndex = EnumTimeTypes.Days Then
       ' A zero duration marks repetition as indefinite. Only the value RepeatDuration.Maximum
       ' together with index 2 (the third list entry, days) maps to it. On non-XP systems that is
       ' 999999 from the designer, so a real entry of 999999 days also means indefinite.
@@ -833,7 +833,7 @@ Public Class CreateTaskForm
 
   Private Sub CreateOrSaveTaskButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OKButton.Click
 
-    Dim pCreatedOrSavedTaskName As String
+    Dim TaskRegistrationName As String
     Dim ErrorText As String = ""
     Dim eTask As Task = Nothing
     ' Existence is checked with the name as typed, before the rules file is validated.
@@ -875,12 +875,12 @@ Public Class CreateTaskForm
 
       ' XP registers by name, later systems by the task's full path in the scheduler.
       If WindowsXPOrLower() Then
-        pCreatedOrSavedTaskName = eTask.Name
+        TaskRegistrationName = eTask.Name
       Else
-        pCreatedOrSavedTaskName = eTask.Path
+        TaskRegistrationName = eTask.Path
       End If
     Else
-      pCreatedOrSavedTaskName = TaskName.Text
+      TaskRegistrationName = TaskName.Text
     End If
 
     Try
@@ -917,7 +917,7 @@ Public Class CreateTaskForm
 
       Try
         ' Register Task in the Scheduler
-        CreatedOrSavedTask = CurrentTaskService.RootFolder.RegisterTaskDefinition(pCreatedOrSavedTaskName, CurrentTaskDefinition)
+        CreatedOrSavedTask = CurrentTaskService.RootFolder.RegisterTaskDefinition(TaskRegistrationName, CurrentTaskDefinition)
 
         ' Set Enable attribute
         CreatedOrSavedTask.Enabled = TaskEnabled.Checked
@@ -958,18 +958,12 @@ Public Class CreateTaskForm
   End Sub
 
   Private Function DateWithoutTime(ByVal iDate As DateTime) As DateTime
-    Dim rDate As DateTime
-
     ' Only the time of day is removed, for example 14:30 on a date becomes 00:00 on the same date.
-    rDate = iDate.Subtract(iDate.TimeOfDay)
-    Return rDate
+    Return iDate.Subtract(iDate.TimeOfDay)
   End Function
 
   Public Function AddTimeToDate(ByVal iDate As DateTime, ByVal iTime As DateTime) As DateTime
-    Dim rDate As DateTime
-
-    rDate = iDate.Add(iTime.TimeOfDay)
-    Return rDate
+    Return iDate.Add(iTime.TimeOfDay)
   End Function
 
   Private Sub ButtonScheduledTasks_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -1055,7 +1049,7 @@ Public Class CreateTaskForm
   End Sub
 
   Private Sub SetDefaultsForRepetitionFields()
-    ' Defaults are 60 minutes every 12 hours on XP, and every 60 minutes for 1 of index 2
+    ' Defaults are 60 minutes every 12 hours on XP, and every 60 minutes for 1 day
     ' otherwise.
     RepeatInterval.Value = 60
 
@@ -1064,7 +1058,7 @@ Public Class CreateTaskForm
       RepeatDurationTimeType.SelectedIndex = EnumTimeTypes.Hours
     Else
       RepeatDuration.Value = 1
-      RepeatDurationTimeType.SelectedIndex = 2
+      RepeatDurationTimeType.SelectedIndex = EnumTimeTypes.Days
     End If
 
     StopAtDurationEnd.Checked = False
