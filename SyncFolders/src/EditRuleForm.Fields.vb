@@ -281,7 +281,7 @@ Partial Public Class EditRuleForm
     End Sub
     Private Sub LinkFileFilter_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles LinkLabelFilterFileShouldMatch.LinkClicked, LinkLabelFilterFileShouldNotMatch.LinkClicked
         Dim EditFilterForm As New EditFilter
-        Dim Temp() As String
+        Dim Entries() As String
         Dim i As Integer
         Dim TextBoxToChange As TextBox
         Dim CaptionText As String = ""
@@ -299,11 +299,11 @@ Partial Public Class EditRuleForm
             ' Splits on both "|" and ":", so a colon inside a pattern is read as a separator and
             ' the parts show as separate lines. For example, "*.tmp | *.bak" becomes two lines,
             ' "*.tmp" and "*.bak".
-            Temp = TextBoxToChange.Text.Split(New String() {"|", ":"}, StringSplitOptions.RemoveEmptyEntries)
-            For i = 0 To Temp.Length - 1
-                If Trim(Temp(i)) > "" Then
+            Entries = TextBoxToChange.Text.Split(New String() {"|", ":"}, StringSplitOptions.RemoveEmptyEntries)
+            For i = 0 To Entries.Length - 1
+                If Trim(Entries(i)) > "" Then
                     If i > 0 Then EditFilterForm.TextBoxPatterns.Text = EditFilterForm.TextBoxPatterns.Text + vbCrLf
-                    EditFilterForm.TextBoxPatterns.Text = EditFilterForm.TextBoxPatterns.Text + Trim(Temp(i))
+                    EditFilterForm.TextBoxPatterns.Text = EditFilterForm.TextBoxPatterns.Text + Trim(Entries(i))
                 End If
             Next
             ' Ends the list with a line break, so text typed at the end starts a new entry on its
@@ -319,11 +319,11 @@ Partial Public Class EditRuleForm
                 ' Line breaks, "|" and ":" all separate entries here. They are joined back with "
                 ' | ", so "*.tmp", new line, "*.bak", new line gives "*.tmp | *.bak". If the
                 ' dialog is cancelled, the box keeps its old text.
-                Temp = EditFilterForm.TextBoxPatterns.Text.Split(New String() {vbCrLf, vbLf, "|", ":"}, StringSplitOptions.RemoveEmptyEntries)
-                For i = 0 To Temp.Length - 1
-                    If Trim(Temp(i)) > "" Then
+                Entries = EditFilterForm.TextBoxPatterns.Text.Split(New String() {vbCrLf, vbLf, "|", ":"}, StringSplitOptions.RemoveEmptyEntries)
+                For i = 0 To Entries.Length - 1
+                    If Trim(Entries(i)) > "" Then
                         If i > 0 Then TextBoxToChange.Text = TextBoxToChange.Text + " | "
-                        TextBoxToChange.Text = TextBoxToChange.Text + Trim(Temp(i))
+                        TextBoxToChange.Text = TextBoxToChange.Text + Trim(Entries(i))
                     End If
                 Next
             End If

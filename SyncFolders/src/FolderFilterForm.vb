@@ -110,8 +110,8 @@ Public Class FolderFilterForm
     ''' </summary>
     Private Sub FillArrayFromTextBox(IgnoreFoldersWithWildcards As Boolean, FoldersWithWildcardsOnly As Boolean)
 
-        Dim Folders As String
-        Dim StrArr() As String
+        Dim Entry As String
+        Dim Entries() As String
         Dim Delimiters() As String
         Dim ExcludeFolder As Boolean
 
@@ -123,23 +123,23 @@ Public Class FolderFilterForm
             ' are dropped by RemoveEmptyEntries.
             Delimiters = New String() {Chr(13) + Chr(10), Chr(10), "|", ":"}
 
-            StrArr = TextBoxExcludeFolders.Text.Split(Delimiters, StringSplitOptions.RemoveEmptyEntries)
+            Entries = TextBoxExcludeFolders.Text.Split(Delimiters, StringSplitOptions.RemoveEmptyEntries)
 
-            For ii As Integer = 0 To StrArr.Length - 1
+            For ii As Integer = 0 To Entries.Length - 1
 
                 ExcludeFolder = True
-                Folders = StrArr(ii).Trim
+                Entry = Entries(ii).Trim
 
                 ' Lines of only spaces survive the split but are empty after trimming, so they are
                 ' skipped.
-                If Trim(Folders) = "" Then
+                If Trim(Entry) = "" Then
                     ExcludeFolder = False
                 Else
 
-                    If IgnoreFoldersWithWildcards And (Folders.Contains("*") Or Folders.Contains("?")) Then
+                    If IgnoreFoldersWithWildcards And (Entry.Contains("*") Or Entry.Contains("?")) Then
                         ExcludeFolder = False
                     Else
-                        If FoldersWithWildcardsOnly And Not Folders.Contains("*") And Not Folders.Contains("?") Then
+                        If FoldersWithWildcardsOnly And Not Entry.Contains("*") And Not Entry.Contains("?") Then
                             ExcludeFolder = False
                         End If
                     End If
@@ -147,7 +147,7 @@ Public Class FolderFilterForm
                 End If
 
                 If ExcludeFolder Then
-                    SubfoldersToExclude.Add(Folders)
+                    SubfoldersToExclude.Add(Entry)
                 End If
 
             Next ii

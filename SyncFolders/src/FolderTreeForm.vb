@@ -218,7 +218,7 @@ Public Class FolderTreeForm
         Dim NodeToExpand As String
         Dim OldNodeToExpand As String = ""
         For I = 0 To AllUnCheckedFolders.Count - 1
-            NodeToExpand = FolderWithoutSlash(AllUnCheckedFolders(I).ToString.ToLower)
+            NodeToExpand = FolderWithoutSlash(AllUnCheckedFolders(I).ToLower)
             If NodeToExpand > Node.FullPath _
             AndAlso NodeToExpand.StartsWith(FolderWithSlash(Node.FullPath).ToLower) Then
                 ' The parent of the unchecked folder is expanded, so the unchecked folder itself
@@ -265,7 +265,7 @@ Public Class FolderTreeForm
     Private Sub FolderTree_BeforeExpand(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewCancelEventArgs) Handles FolderTree.BeforeExpand
         ' Subfolders are read only on the first expansion. After that, the dummy is gone and the
         ' real children stay.
-        If CType(e.Node.FirstNode, TreeNode).Text = DummyFolderName Then
+        If e.Node.FirstNode.Text = DummyFolderName Then
             AddAllSubFoldersToNode(e.Node)
         End If
     End Sub
@@ -356,9 +356,9 @@ Public Class FolderTreeForm
 
             ParentNode.Nodes.AddRange(NodeArray)
 
-            ' 2 is the mixed state. A parent that is already mixed keeps that state, so no recount
+            ' A parent that is already mixed keeps that state, so no recount
             ' upward is needed.
-            If TmpNodeTag.UnCheckedNodes > 0 And Not ParentNode.StateImageIndex = 2 Then
+            If TmpNodeTag.UnCheckedNodes > 0 And Not ParentNode.StateImageIndex = NODE_STATES.MixedState Then
                 UpdateParentState(ParentNode)
             End If
         End If
@@ -475,11 +475,11 @@ Public Class FolderTreeForm
             Dim bm As New Bitmap(16, 16)
             Dim g As Graphics = Graphics.FromImage(bm)
             Select Case i
-                Case 0
+                Case NODE_STATES.UnCheckedState
                     CheckBoxRenderer.DrawCheckBox(g, New Point(0, 1), Windows.Forms.VisualStyles.CheckBoxState.UncheckedNormal)
-                Case 1
+                Case NODE_STATES.CheckedState
                     CheckBoxRenderer.DrawCheckBox(g, New Point(0, 1), Windows.Forms.VisualStyles.CheckBoxState.CheckedNormal)
-                Case 2
+                Case NODE_STATES.MixedState
                     CheckBoxRenderer.DrawCheckBox(g, New Point(0, 1), Windows.Forms.VisualStyles.CheckBoxState.MixedNormal)
             End Select
             g.Dispose()
