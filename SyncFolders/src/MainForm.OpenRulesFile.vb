@@ -16,16 +16,16 @@ Partial Public Class MainForm
         Dim NumberOfRules As Integer
         Dim RuleNumberIncludingDisabledRules As Integer
         Dim InsertIndex As Integer
-        Dim i As Integer, JunctionPos As Integer
+        Dim PrefixLength As Integer, SeparatorPosition As Integer
         Dim Index As Integer
         Dim RuleFileVersion As Double = 0
         Dim ImportedRuleNumber As String
-        Dim ReadFileVersionFilter As String
+        Dim ReadFileVersion As String
         Dim ErrorExists As Boolean
         Dim TempRead As System.IO.StreamReader
         Dim ImportedRule As ListViewItem
-        Dim ImportRuleNumber As Boolean
-        Dim ReadFilterIncludeFoldersActive As Boolean = False
+        Dim RuleNumbersLeft As Boolean
+        Dim NewerPatternKeyRead As Boolean = False
         Dim ReadString As String
         Dim Keyword As String
         Dim ReadValue As String
@@ -34,7 +34,7 @@ Partial Public Class MainForm
         Dim ReadTargetFolderArchive As String
         Dim ReadFolderForTimeStampedFiles As String
         Dim TempFileName As String = ""
-        Dim ErrorExistsAllFilters As Boolean
+        Dim EndOfRuleReached As Boolean
         Dim ExcludeFolderListRead As Boolean
         Dim TempListOfFilters As New List(Of String)
 
@@ -42,9 +42,9 @@ Partial Public Class MainForm
 
         OpenRulesFile = False
 
-        Dim ActualTempRuleNumberAsString As String = ""
+        Dim HighestNumberReached As String = ""
         ImportedRuleNumber = ""
-        ImportRuleNumber = True
+        RuleNumbersLeft = True
         ' Expanded before the existence check so that the check and the read use the same path.
         iFileName = ExpandFileOrPath(iFileName)
 
@@ -73,12 +73,12 @@ Partial Public Class MainForm
 
             If ReadString = "AllSyncRules" Then
 
-                ReadFileVersionFilter = TempRead.ReadLine()
+                ReadFileVersion = TempRead.ReadLine()
 
                 Try
                     ' A version that cannot be parsed becomes -1, which keeps it out of the
                     ' version-based pattern conversion further down.
-                    RuleFileVersion = Double.Parse(ReadFileVersionFilter, CultureInfo.InvariantCulture)
+                    RuleFileVersion = Double.Parse(ReadFileVersion, CultureInfo.InvariantCulture)
                 Catch ex As Exception
                     RuleFileVersion = -1
                 End Try
@@ -91,15 +91,15 @@ Partial Public Class MainForm
                 ' are applied only when opening, never when importing.
                 Do While Len(ReadString) > 0 AndAlso Not (ReadString.StartsWith("NumberOfRules"))
                     If Not ImportingRules Then
-                        JunctionPos = FirstSlashPosition(ReadString)
+                        SeparatorPosition = FirstSlashPosition(ReadString)
 
-                        If JunctionPos > 0 Then
+                        If SeparatorPosition > 0 Then
                             ' The value starts four characters after the position
                             ' FirstSlashPosition returns, and the keyword is everything before
                             ' that position. Separator handling here must match the rule loop
                             ' below.
-                            ReadValue = Mid(ReadString, JunctionPos + 4, Len(ReadString))
-                            Keyword = Mid(ReadString, 1, JunctionPos - 1)
+                            ReadValue = Mid(ReadString, SeparatorPosition + 4, Len(ReadString))
+                            Keyword = Mid(ReadString, 1, SeparatorPosition - 1)
 
                             Select Case Keyword
                                 Case "UseColorsOfSyncFoldersForRules" : Rules.UseItemBackColorsOfSyncFolders = FromYesNoToBoolean(ReadValue)
@@ -113,13 +113,13 @@ Partial Public Class MainForm
                 ' The fore-color flag always follows the back-color flag.
                 Rules.UseItemForeColorsOfSyncFolders = Rules.UseItemBackColorsOfSyncFolders
 
-                JunctionPos = FirstSlashPosition(ReadString)
+                SeparatorPosition = FirstSlashPosition(ReadString)
 
                 ' A missing count line leaves NumberOfRules at 0, and Val gives 0 for non-numeric
                 ' text. No rule is read, yet the result is still True.
-                If JunctionPos > 0 Then
+                If SeparatorPosition > 0 Then
                     'Leggo il numero di regole
-                    NumberOfRules = CInt(Val(Mid(ReadString, JunctionPos + 4, Len(ReadString))))
+                    NumberOfRules = CInt(Val(Mid(ReadString, SeparatorPosition + 4, Len(ReadString))))
 
                 Else
                     NumberOfRules = 0
@@ -162,9 +162,9 @@ Partial Public Class MainForm
                         ' A non-empty value from GetNewRuleNumber ends the import without an
                         ' error. Rules already added are kept, and the closing message comes from
                         ' the alternative set of resources.
-                        ImportedRuleNumber = GetNewRuleNumber(ActualTempRuleNumberAsString)
-                        If Len(ActualTempRuleNumberAsString) > 0 Then
-                            ImportRuleNumber = False
+                        ImportedRuleNumber = GetNewRuleNumber(HighestNumberReached)
+                        If Len(HighestNumberReached) > 0 Then
+                            RuleNumbersLeft = False
                             Exit For
                         End If
                     End If
@@ -245,20 +245,20 @@ Partial Public Class MainForm
                     ImportedRule.SubItems(60).Text = "No"
 
                     Index = 0
-                    ErrorExistsAllFilters = False
+                    EndOfRuleReached = False
                     ' Reads Keyword/Value lines until one has no separator, which ends the current
                     ' rule. Keywords not listed below are ignored, so the defaults above stay.
                     ' Each rule is capped at 1000000 lines.
-                    Do While Not ErrorExistsAllFilters And Index < 1000000
+                    Do While Not EndOfRuleReached And Index < 1000000
 
                         ReadString = Trim(TempRead.ReadLine())
                         Index = Index + 1
 
-                        JunctionPos = FirstSlashPosition(ReadString)
+                        SeparatorPosition = FirstSlashPosition(ReadString)
 
-                        If JunctionPos > 0 Then
-                            ReadValue = Mid(ReadString, JunctionPos + 4, Len(ReadString))
-                            Keyword = Mid(ReadString, 1, JunctionPos - 1)
+                        If SeparatorPosition > 0 Then
+                            ReadValue = Mid(ReadString, SeparatorPosition + 4, Len(ReadString))
+                            Keyword = Mid(ReadString, 1, SeparatorPosition - 1)
 
                             Select Case Keyword
                                 Case "RuleNumber"
@@ -323,10 +323,10 @@ Partial Public Class MainForm
                                 Case "FilterFileShouldMatch"
                                     ' Reading either newer pattern key turns off the conversion
                                     ' from the older begin/end filters after the loop.
-                                    ReadFilterIncludeFoldersActive = True
+                                    NewerPatternKeyRead = True
                                     ImportedRule.SubItems(25).Text = ReadValue
                                 Case "FilterFileShouldNotMatch"
-                                    ReadFilterIncludeFoldersActive = True
+                                    NewerPatternKeyRead = True
                                     ImportedRule.SubItems(26).Text = ReadValue
                                 Case "ActionSourceFileAddedTargetFileAdded"
                                     ' Older files store the action as text and it is mapped to a
@@ -411,7 +411,7 @@ Partial Public Class MainForm
                                 Case "FilterFilesSkipZeroByteFiles" : ImportedRule.SubItems(60).Text = ReadValue
                             End Select
                         Else
-                            ErrorExistsAllFilters = True
+                            EndOfRuleReached = True
                         End If
                     Loop
 
@@ -438,7 +438,7 @@ Partial Public Class MainForm
                     ' Builds the newer pattern columns from the older begin/end filters, unless a
                     ' newer pattern key was read. For example, begin "abc" and end ".tmp" give
                     ' "abc*|*.tmp", and not-begin "x" gives "x*" in column 26.
-                    If Not ReadFilterIncludeFoldersActive Then
+                    If Not NewerPatternKeyRead Then
                         If Trim(ImportedRule.SubItems(8).Text) > "" Then ImportedRule.SubItems(25).Text = Trim(ImportedRule.SubItems(8).Text) & "*"
                         If Trim(ImportedRule.SubItems(10).Text) > "" Then
                             If ImportedRule.SubItems(25).Text > "" Then ImportedRule.SubItems(25).Text = ImportedRule.SubItems(25).Text & "|"
@@ -546,12 +546,12 @@ Partial Public Class MainForm
                         If Not IsNothing(TempListOfFilters) Then
                             If TempListOfFilters.Count > 0 Then
                                 For FilterIndex As Integer = 0 To TempListOfFilters.Count - 1
-                                    If TempListOfFilters(FilterIndex).ToString.ToLower.StartsWith(ImportedRule.SubItems(3).Text.ToLower) Then
-                                        i = ImportedRule.SubItems(3).Text.Length
-                                        DirectCast(ImportedRule.SubItems(59).Tag, List(Of String)).Add(Mid(TempListOfFilters.Item(FilterIndex).ToString, i + 1))
-                                    ElseIf TempListOfFilters(FilterIndex).ToString.ToLower.StartsWith(ImportedRule.SubItems(5).Text.ToLower) Then
-                                        i = ImportedRule.SubItems(5).Text.Length
-                                        DirectCast(ImportedRule.SubItems(59).Tag, List(Of String)).Add(Mid(TempListOfFilters.Item(FilterIndex).ToString, i + 1))
+                                    If TempListOfFilters(FilterIndex).ToLower.StartsWith(ImportedRule.SubItems(3).Text.ToLower) Then
+                                        PrefixLength = ImportedRule.SubItems(3).Text.Length
+                                        DirectCast(ImportedRule.SubItems(59).Tag, List(Of String)).Add(Mid(TempListOfFilters.Item(FilterIndex), PrefixLength + 1))
+                                    ElseIf TempListOfFilters(FilterIndex).ToLower.StartsWith(ImportedRule.SubItems(5).Text.ToLower) Then
+                                        PrefixLength = ImportedRule.SubItems(5).Text.Length
+                                        DirectCast(ImportedRule.SubItems(59).Tag, List(Of String)).Add(Mid(TempListOfFilters.Item(FilterIndex), PrefixLength + 1))
                                     End If
                                 Next
                             End If
@@ -605,7 +605,7 @@ Partial Public Class MainForm
                         SetFileVariables(iFileName, True)
                         AddFileToRecentFileList(iFileName)
                     Else
-                        If ImportRuleNumber Then
+                        If RuleNumbersLeft Then
                             If RuleNumberIncludingDisabledRules < 1 Then
                                 MessageBoxEx.MsgBoxEx(GetResourceString("Message0023", FileOrFolderWithoutPath(iFileName), Nothing, Nothing), MsgBoxStyle.Information, Nothing)
                             ElseIf RuleNumberIncludingDisabledRules = 1 Then
