@@ -54,10 +54,10 @@ Partial Public Class MainForm
                 If pCurrentOptions.ShowAlertMessages <> 0 Then
                     TaskbarNotifier1.ShowPopUp("SyncFolders", NotifyIcon1.BalloonTipText, 6000, 1000, 1000, TaskBarNotifier.TYPE_OF_POPUP.AppearingFromBottom)
                     ' Block until the popup has hidden itself, pumping messages so it can animate
-                    ' and close. Each pass sleeps 10 ms, the value of MinimumVisibleColumnWidth.
+                    ' and close. Each pass sleeps 10 ms.
                     While TaskbarNotifier1.Visible
                         Application.DoEvents()
-                        Sleep(MinimumVisibleColumnWidth)
+                        Sleep(10)
                     End While
                 End If
 
@@ -93,50 +93,50 @@ Partial Public Class MainForm
         SaveFormSizeAndColumnHeaders()
     End Sub
     Private Sub ToolStripColoring_Click(sender As Object, e As EventArgs) Handles ToolStripRuleColoring.Click
-        Dim BackgroundColorChanged As Boolean
-        Dim TestingForm As New RulesColoringForm
+        Dim ColorsChanged As Boolean
+        Dim ColoringForm As New RulesColoringForm
         Dim OldUseBackColorOfSyncFolders As Boolean = Rules.UseItemBackColorsOfSyncFolders
         Dim RuleToEdit As ListViewItem
         Dim Item As ListViewItem
-        BackgroundColorChanged = False
+        ColorsChanged = False
         ' Colour edits must not create undo entries one by one. The single snapshot is taken by
         ' HandleChangesDoneProperties once all selected rules are updated.
         LogUserActionForUndo = False
-        TestingForm.UseSyncFoldersColorsForRules = Rules.UseItemBackColorsOfSyncFolders
+        ColoringForm.UseSyncFoldersColorsForRules = Rules.UseItemBackColorsOfSyncFolders
         If Rules.SelectedItems.Count > 0 Then
             RuleToEdit = Rules.SelectedItems(0)
             ' The dialog starts from the first selected rule's colours, stored as hex text in
             ' sub-items 48 and 49. The result is then applied to every selected rule.
-            TestingForm.RulesBackgroundColor = HexToColor(RuleToEdit.SubItems(48).Text)
-            TestingForm.RulesTextColor = HexToColor(RuleToEdit.SubItems(49).Text)
-            TestingForm.StartPosition = FormStartPosition.CenterParent
-            If TestingForm.ShowDialog = DialogResult.OK Then
-                Rules.UseItemBackColorsOfSyncFolders = TestingForm.UseSyncFoldersColorsForRules
+            ColoringForm.RulesBackgroundColor = HexToColor(RuleToEdit.SubItems(48).Text)
+            ColoringForm.RulesTextColor = HexToColor(RuleToEdit.SubItems(49).Text)
+            ColoringForm.StartPosition = FormStartPosition.CenterParent
+            If ColoringForm.ShowDialog = DialogResult.OK Then
+                Rules.UseItemBackColorsOfSyncFolders = ColoringForm.UseSyncFoldersColorsForRules
                 ' The fore-colour flag always follows the back-colour flag.
                 Rules.UseItemForeColorsOfSyncFolders = Rules.UseItemBackColorsOfSyncFolders
                 Rules.Refresh()
-                If OldUseBackColorOfSyncFolders <> Rules.UseItemBackColorsOfSyncFolders Then BackgroundColorChanged = True
+                If OldUseBackColorOfSyncFolders <> Rules.UseItemBackColorsOfSyncFolders Then ColorsChanged = True
                 For Each Item In Rules.SelectedItems
-                    If Item.ForeColor <> TestingForm.RulesTextColor Or Item.BackColor <> TestingForm.RulesBackgroundColor Then
-                        SetColorsOfOneRule(Item, TestingForm.RulesTextColor, TestingForm.RulesBackgroundColor)
-                        BackgroundColorChanged = True
+                    If Item.ForeColor <> ColoringForm.RulesTextColor Or Item.BackColor <> ColoringForm.RulesBackgroundColor Then
+                        SetColorsOfOneRule(Item, ColoringForm.RulesTextColor, ColoringForm.RulesBackgroundColor)
+                        ColorsChanged = True
                     End If
                 Next
 
             End If
         End If
         LogUserActionForUndo = True
-        If BackgroundColorChanged Then HandleChangesDoneProperties()
-        TestingForm.Dispose()
+        If ColorsChanged Then HandleChangesDoneProperties()
+        ColoringForm.Dispose()
     End Sub
 
     Private Sub CheckAllDownloadLocationsToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles CheckAllDownloadLocationsToolStripMenuItem.Click
-        Dim ClassCheckNewUpdate As New ClassCheckNewUpdate
-        ClassCheckNewUpdate.TestIfAllFilesCanBeReached()
+        Dim UpdateChecker As New ClassCheckNewUpdate
+        UpdateChecker.TestIfAllFilesCanBeReached()
     End Sub
 
     Private Sub DownloadVersionInformationMultipleTimesToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles DownloadVersionInformationMultipleTimesToolStripMenuItem.Click
-        Dim ClassCheckNewUpdate As New ClassCheckNewUpdate
+        Dim UpdateChecker As New ClassCheckNewUpdate
         Dim WebSiteOptionsForm As New Form
         Dim GroupBox1 As New GroupBox
         Dim RadioButtonMyWebSite As New RadioButton
@@ -191,11 +191,11 @@ Partial Public Class MainForm
         ' closed without pressing Start Test.
         Do While Result = DialogResult.OK
             If RadioButtonMyWebSite.Checked Then
-                ClassCheckNewUpdate.TestDownloadSpeed("MyWebsite", CInt(NumericUpDown1.Value))
+                UpdateChecker.TestDownloadSpeed("MyWebsite", CInt(NumericUpDown1.Value))
             ElseIf RadioButtonGoogleDrive.Checked Then
-                ClassCheckNewUpdate.TestDownloadSpeed("GoogleDrive", CInt(NumericUpDown1.Value))
+                UpdateChecker.TestDownloadSpeed("GoogleDrive", CInt(NumericUpDown1.Value))
             ElseIf RadioButtonDropBox.Checked Then
-                ClassCheckNewUpdate.TestDownloadSpeed("Dropbox", CInt(NumericUpDown1.Value))
+                UpdateChecker.TestDownloadSpeed("Dropbox", CInt(NumericUpDown1.Value))
             End If
             Result = WebSiteOptionsForm.ShowDialog(Me)
         Loop
@@ -246,9 +246,9 @@ Partial Public Class MainForm
 
     Private Sub SwapSourceAndTargetFoldersForSelectedRules()
         Dim Index As Integer
-        Dim ChangeItem As Integer
-        Dim OldType1 As String
-        Dim OldType2 As String
+        Dim RuleIndex As Integer
+        Dim OldSourceFolder As String
+        Dim OldTargetFolder As String
 
         If Rules.SelectedIndices.Count > 0 Then
             'AddRulesToChangeList before changes are done
@@ -257,11 +257,11 @@ Partial Public Class MainForm
             For Index = 0 To Rules.SelectedIndices.Count - 1
                 ' Swaps the texts of sub-items 3 and 5 of each selected rule, with logging
                 ' suppressed so the loop adds no undo entries.
-                ChangeItem = Rules.SelectedIndices(Index)
-                OldType1 = Rules.Items(ChangeItem).SubItems(3).Text
-                OldType2 = Rules.Items(ChangeItem).SubItems(5).Text
-                Rules.Items(ChangeItem).SubItems(3).Text = OldType2
-                Rules.Items(ChangeItem).SubItems(5).Text = OldType1
+                RuleIndex = Rules.SelectedIndices(Index)
+                OldSourceFolder = Rules.Items(RuleIndex).SubItems(3).Text
+                OldTargetFolder = Rules.Items(RuleIndex).SubItems(5).Text
+                Rules.Items(RuleIndex).SubItems(3).Text = OldTargetFolder
+                Rules.Items(RuleIndex).SubItems(5).Text = OldSourceFolder
             Next
             LogUserActionForUndo = True
             HandleChangesDoneProperties()
