@@ -114,13 +114,12 @@ Partial Public Class MainForm
     ReadCommandLineAndStartupActions()
 
     ' In Normal mode the foreground lock is released. Any other start mode starts the timer
-    ' instead, so the requested action begins once startup is done. The interval reuses
-    ' DefaultTabSizeWidth.
+    ' instead, so the requested action begins once startup is done.
     SynchronizeDirectlyTimer.Enabled = False
     If StartMode = START_MODE.Normal Then
       Win32API.LockSetForegroundWindow(2) ' LSFW_UNLOCK=2
     Else
-      SynchronizeDirectlyTimer.Interval = DefaultTabSizeWidth
+      SynchronizeDirectlyTimer.Interval = 100
       SynchronizeDirectlyTimer.Enabled = True
     End If
   End Sub
@@ -253,7 +252,7 @@ Partial Public Class MainForm
     ' The window is hidden before the help window is closed and the update prompt is shown.
     Me.Visible = False
 
-    If TaskIdSyncFoldersHelp > 0 Then
+    If HelpFileOpenResult > 0 Then
       Dim HwndHelpWindow As Int32 = CInt(GetHwndHelpWindow())
       If HwndHelpWindow > 0 Then
         Win32API.SendMessage(HwndHelpWindow, WM_CLOSE, 0, 0)
@@ -296,12 +295,12 @@ Partial Public Class MainForm
       ' Leftover setup files in the temp SyncFolders folder are removed when no installation
       ' follows. The folder is deleted only if it ends up empty, and any error here is ignored.
       Try
-        Dim SyncFolersTempFolderWithSlash As String = FolderWithSlash(System.IO.Path.GetTempPath) & "SyncFolders"
-        If FolderExists(SyncFolersTempFolderWithSlash) Then
-          DeleteNamedFile(FolderWithSlash(SyncFolersTempFolderWithSlash) & "setup.exe")
-          DeleteNamedFile(FolderWithSlash(SyncFolersTempFolderWithSlash) & "SetupSyncFolders.msi")
-          If ReadFolderData.FolderIsEmpty(SyncFolersTempFolderWithSlash) Then
-            DeleteNamedFolder(SyncFolersTempFolderWithSlash)
+        Dim SyncFoldersTempFolder As String = FolderWithSlash(System.IO.Path.GetTempPath) & "SyncFolders"
+        If FolderExists(SyncFoldersTempFolder) Then
+          DeleteNamedFile(FolderWithSlash(SyncFoldersTempFolder) & "setup.exe")
+          DeleteNamedFile(FolderWithSlash(SyncFoldersTempFolder) & "SetupSyncFolders.msi")
+          If ReadFolderData.FolderIsEmpty(SyncFoldersTempFolder) Then
+            DeleteNamedFolder(SyncFoldersTempFolder)
           End If
         End If
       Catch ex As Exception
@@ -331,7 +330,7 @@ Partial Public Class MainForm
     End If
   End Sub
 
-  Private Sub NotifyIcon_MouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles NotifyIcon1.MouseDoubleClick
+  Private Sub NotifyIcon1_MouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles NotifyIcon1.MouseDoubleClick
     If e.Button = MouseButtons.Left Then
       ActivateSyncFolders(False)
     End If
@@ -445,10 +444,10 @@ Partial Public Class MainForm
     SaveFileDialog.InitialDirectory = CurrentPathFileNameRules
     SaveFileDialog.Filter = GetResourceString("LabelRulesFiles") & " (*.rls)|*.rls"
 
-    Dim ShowDialog As DialogResult = SaveFileDialog.ShowDialog()
+    Dim Answer As DialogResult = SaveFileDialog.ShowDialog()
     Me.Refresh()
     Try
-      If ShowDialog = DialogResult.OK And Len(SaveFileDialog.FileName) > 0 Then
+      If Answer = DialogResult.OK And Len(SaveFileDialog.FileName) > 0 Then
         Dim SaveFile As Boolean = True
         If FileExists(SaveFileDialog.FileName) Then
           Dim Position As Int32 = LastSlashPosition(SaveFileDialog.FileName)
@@ -505,8 +504,8 @@ Partial Public Class MainForm
     Dim FileIndex As Int32 = CInt(Val(Mid(sender.ToString, 2, 1)))
     If FileExists(pCurrentOptions.RecentFiles(FileIndex)) Then
       If CloseCurrentFile(pCurrentOptions.RecentFiles(FileIndex)) Then
-        Dim RulesfileWithErrors As Boolean
-        If OpenRulesFile(pCurrentOptions.RecentFiles(FileIndex), False, True, True, RulesfileWithErrors) Then
+        Dim AnyRuleImported As Boolean
+        If OpenRulesFile(pCurrentOptions.RecentFiles(FileIndex), False, True, True, AnyRuleImported) Then
         End If
       End If
     Else
@@ -562,10 +561,10 @@ Partial Public Class MainForm
   Private Sub ComDeleteRule_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripDeleteRule.Click, RightMouseDeleteRule.Click
 #Enable Warning IDE1006 ' Naming Styles
 
-    Dim RuleToEdit As Int32 = GetUniqueSelectedRule()
-    If RuleToEdit >= 0 Then
+    Dim RuleToDelete As Int32 = GetUniqueSelectedRule()
+    If RuleToDelete >= 0 Then
       If SyncOptions.pCurrentOptions.QuestionOnDelete = 1 Then
-        If MessageBoxEx.MsgBoxEx(GetResourceString("Question0006", Rules.Items(RuleToEdit).SubItems(1).Text), MsgBoxStyle.YesNo Or MsgBoxStyle.Question) <> MsgBoxResult.Yes Then
+        If MessageBoxEx.MsgBoxEx(GetResourceString("Question0006", Rules.Items(RuleToDelete).SubItems(1).Text), MsgBoxStyle.YesNo Or MsgBoxStyle.Question) <> MsgBoxResult.Yes Then
           Exit Sub
         End If
       End If
@@ -585,10 +584,10 @@ Partial Public Class MainForm
     ' (formerly 3) is selected. If that index is past the end, the last rule is selected.
     Dim PossibleNextRuletoSelect As Int32 = Rules.Items.Count + 1
     While Rules.SelectedIndices.Count > 0
-      RuleToEdit = Rules.SelectedIndices(0)
-      Rules.Items(RuleToEdit).Remove()
-      If RuleToEdit < PossibleNextRuletoSelect Then
-        PossibleNextRuletoSelect = RuleToEdit
+      RuleToDelete = Rules.SelectedIndices(0)
+      Rules.Items(RuleToDelete).Remove()
+      If RuleToDelete < PossibleNextRuletoSelect Then
+        PossibleNextRuletoSelect = RuleToDelete
       End If
     End While
     If PossibleNextRuletoSelect < Rules.Items.Count Then
@@ -621,9 +620,9 @@ Partial Public Class MainForm
 #Disable Warning IDE1006 ' Naming Styles
   Private Sub RightMouseInExcludeRule_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles RightMouseIncludeRule.Click, RightMouseExcludeRule.Click
 #Enable Warning IDE1006 ' Naming Styles
-    Dim SelectedRulized As Int32 = GetUniqueSelectedRule()
-    If SelectedRulized >= 0 Then
-      Rules.Items(SelectedRulized).Checked = Not (Rules.Items(SelectedRulized).Checked)
+    Dim SelectedRule As Int32 = GetUniqueSelectedRule()
+    If SelectedRule >= 0 Then
+      Rules.Items(SelectedRule).Checked = Not (Rules.Items(SelectedRule).Checked)
     End If
   End Sub
 

@@ -5,13 +5,13 @@ Partial Public Class MainForm
   ''' <summary>
   ''' ShellExecute's result for the help file, above 32 once it has been opened; 0 before.
   ''' </summary>
-  Private TaskIdSyncFoldersHelp As Int32 = 0
+  Private HelpFileOpenResult As Int32 = 0
 
   ''' <summary>
   ''' Opens the help file SyncFolders.chm beside the program in the help viewer.
   ''' </summary>
   Private Sub StartSyncFoldersHelp()
-    TaskIdSyncFoldersHelp = CInt(Win32API.ShellExecute(Me.Handle, "open", FolderWithSlash(SyncFoldersStartUpPath) & "SyncFolders.chm", "", "", 1))
+    HelpFileOpenResult = CInt(Win32API.ShellExecute(Me.Handle, "open", FolderWithSlash(SyncFoldersStartUpPath) & "SyncFolders.chm", "", "", 1))
   End Sub
 
   ''' <summary>
