@@ -5,7 +5,7 @@ Partial Class MainForm
     Friend WithEvents ToolStripSeparator17 As System.Windows.Forms.ToolStripSeparator
     Friend WithEvents RecycleBinToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ScheduledTasksToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents HelpToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents HelpHidden As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ComTabScanCopy As System.Windows.Forms.Button
     Friend WithEvents ComTabSynchronizeCopy As System.Windows.Forms.Button
     Friend WithEvents MessageFrame As System.Windows.Forms.GroupBox

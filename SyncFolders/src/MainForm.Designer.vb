@@ -20,7 +20,7 @@ Partial Class MainForm
         Me.UndoHidden = New System.Windows.Forms.ToolStripMenuItem()
         Me.RedoHidden = New System.Windows.Forms.ToolStripMenuItem()
         Me.Help = New System.Windows.Forms.ToolStripMenuItem()
-        Me.HelpToolStripMenuItem1 = New System.Windows.Forms.ToolStripMenuItem()
+        Me.HelpHidden = New System.Windows.Forms.ToolStripMenuItem()
         Me.EnableLoggingnotVisibleToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.CheckAllDownloadLocationsToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.DownloadVersionInformationMultipleTimesToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
@@ -73,7 +73,7 @@ Partial Class MainForm
         Me.AboutSyncFoldersToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.ProgressIndicatorImage = New PictureBoxEnhanced()
         Me.TabControl1 = New System.Windows.Forms.TabControl()
-        Me.TabPage1 = New System.Windows.Forms.TabPage()
+        Me.TabPageRules = New System.Windows.Forms.TabPage()
         Me.ToolStripRulesFile = New System.Windows.Forms.ToolStrip()
         Me.ToolStripDropDownRules = New System.Windows.Forms.ToolStripDropDownButton()
         Me.ToolStripFileNew = New System.Windows.Forms.ToolStripMenuItem()
@@ -187,7 +187,7 @@ Partial Class MainForm
         Me.ComSaveRules = New System.Windows.Forms.Button()
         Me.ComTabScan = New System.Windows.Forms.Button()
         Me.ComTabSynchronize = New System.Windows.Forms.Button()
-        Me.TabPage2 = New System.Windows.Forms.TabPage()
+        Me.TabPageProcessing = New System.Windows.Forms.TabPage()
         Me.InformationFrame = New System.Windows.Forms.GroupBox()
         Me.LFilesSynchronized = New System.Windows.Forms.Label()
         Me.LFoldersSynchronized = New System.Windows.Forms.Label()
@@ -230,9 +230,9 @@ Partial Class MainForm
         Me.ToolStripSettings.SuspendLayout()
         CType(Me.ProgressIndicatorImage, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.TabControl1.SuspendLayout()
-        Me.TabPage1.SuspendLayout()
+        Me.TabPageRules.SuspendLayout()
         Me.ToolStripRulesFile.SuspendLayout()
-        Me.TabPage2.SuspendLayout()
+        Me.TabPageProcessing.SuspendLayout()
         Me.InformationFrame.SuspendLayout()
         Me.MessageFrame.SuspendLayout()
         Me.SuspendLayout()
@@ -306,15 +306,15 @@ Partial Class MainForm
         '
         'Help
         '
-        Me.Help.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.HelpToolStripMenuItem1, Me.EnableLoggingnotVisibleToolStripMenuItem, Me.CheckAllDownloadLocationsToolStripMenuItem, Me.DownloadVersionInformationMultipleTimesToolStripMenuItem})
+        Me.Help.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.HelpHidden, Me.EnableLoggingnotVisibleToolStripMenuItem, Me.CheckAllDownloadLocationsToolStripMenuItem, Me.DownloadVersionInformationMultipleTimesToolStripMenuItem})
         Me.Help.Name = "Help"
         Me.Help.Text = "Help"
         '
-        'HelpToolStripMenuItem1
+        'HelpHidden
         '
-        Me.HelpToolStripMenuItem1.Name = "HelpToolStripMenuItem1"
-        Me.HelpToolStripMenuItem1.ShortcutKeys = System.Windows.Forms.Keys.F1
-        Me.HelpToolStripMenuItem1.Text = "Help"
+        Me.HelpHidden.Name = "HelpHidden"
+        Me.HelpHidden.ShortcutKeys = System.Windows.Forms.Keys.F1
+        Me.HelpHidden.Text = "Help"
         '
         'EnableLoggingnotVisibleToolStripMenuItem
         '
@@ -630,8 +630,8 @@ Partial Class MainForm
         '
         'TabControl1
         '
-        Me.TabControl1.Controls.Add(Me.TabPage1)
-        Me.TabControl1.Controls.Add(Me.TabPage2)
+        Me.TabControl1.Controls.Add(Me.TabPageRules)
+        Me.TabControl1.Controls.Add(Me.TabPageProcessing)
         Me.TabControl1.ItemSize = New System.Drawing.Size(100, 21)
         Me.TabControl1.Location = New System.Drawing.Point(7, 4)
         Me.TabControl1.Name = "TabControl1"
@@ -640,20 +640,20 @@ Partial Class MainForm
         Me.TabControl1.SizeMode = System.Windows.Forms.TabSizeMode.Fixed
         Me.TabControl1.TabIndex = 0
         '
-        'TabPage1
+        'TabPageRules
         '
-        Me.TabPage1.Controls.Add(Me.Rules)
-        Me.TabPage1.Controls.Add(Me.ToolStripRulesFile)
-        Me.TabPage1.Controls.Add(Me.ComSaveRules)
-        Me.TabPage1.Controls.Add(Me.ComTabScan)
-        Me.TabPage1.Controls.Add(Me.ComTabSynchronize)
-        Me.TabPage1.Location = New System.Drawing.Point(4, 25)
-        Me.TabPage1.Name = "TabPage1"
-        Me.TabPage1.Padding = New System.Windows.Forms.Padding(3)
-        Me.TabPage1.Size = New System.Drawing.Size(678, 379)
-        Me.TabPage1.TabIndex = 0
-        Me.TabPage1.Text = "Rules"
-        Me.TabPage1.UseVisualStyleBackColor = True
+        Me.TabPageRules.Controls.Add(Me.Rules)
+        Me.TabPageRules.Controls.Add(Me.ToolStripRulesFile)
+        Me.TabPageRules.Controls.Add(Me.ComSaveRules)
+        Me.TabPageRules.Controls.Add(Me.ComTabScan)
+        Me.TabPageRules.Controls.Add(Me.ComTabSynchronize)
+        Me.TabPageRules.Location = New System.Drawing.Point(4, 25)
+        Me.TabPageRules.Name = "TabPageRules"
+        Me.TabPageRules.Padding = New System.Windows.Forms.Padding(3)
+        Me.TabPageRules.Size = New System.Drawing.Size(678, 379)
+        Me.TabPageRules.TabIndex = 0
+        Me.TabPageRules.Text = "Rules"
+        Me.TabPageRules.UseVisualStyleBackColor = True
         '
         'ToolStripRulesFile
         '
@@ -1072,23 +1072,23 @@ Partial Class MainForm
         Me.ComTabSynchronize.Text = "Synchronize"
         Me.ComTabSynchronize.UseVisualStyleBackColor = True
         '
-        'TabPage2
+        'TabPageProcessing
         '
-        Me.TabPage2.Controls.Add(Me.InformationFrame)
-        Me.TabPage2.Controls.Add(Me.MessageFrame)
-        Me.TabPage2.Controls.Add(Me.ComDetails)
-        Me.TabPage2.Controls.Add(Me.ComErrors)
-        Me.TabPage2.Controls.Add(Me.ComTabScanCopy)
-        Me.TabPage2.Controls.Add(Me.ComTabSynchronizeCopy)
-        Me.TabPage2.Controls.Add(Me.TmpGroupBoxForMinimumSizeWidth)
-        Me.TabPage2.Controls.Add(Me.TmpGroupBoxForMinimumSizeHeight)
-        Me.TabPage2.Location = New System.Drawing.Point(4, 25)
-        Me.TabPage2.Name = "TabPage2"
-        Me.TabPage2.Padding = New System.Windows.Forms.Padding(3)
-        Me.TabPage2.Size = New System.Drawing.Size(678, 379)
-        Me.TabPage2.TabIndex = 1
-        Me.TabPage2.Text = "Processing"
-        Me.TabPage2.UseVisualStyleBackColor = True
+        Me.TabPageProcessing.Controls.Add(Me.InformationFrame)
+        Me.TabPageProcessing.Controls.Add(Me.MessageFrame)
+        Me.TabPageProcessing.Controls.Add(Me.ComDetails)
+        Me.TabPageProcessing.Controls.Add(Me.ComErrors)
+        Me.TabPageProcessing.Controls.Add(Me.ComTabScanCopy)
+        Me.TabPageProcessing.Controls.Add(Me.ComTabSynchronizeCopy)
+        Me.TabPageProcessing.Controls.Add(Me.TmpGroupBoxForMinimumSizeWidth)
+        Me.TabPageProcessing.Controls.Add(Me.TmpGroupBoxForMinimumSizeHeight)
+        Me.TabPageProcessing.Location = New System.Drawing.Point(4, 25)
+        Me.TabPageProcessing.Name = "TabPageProcessing"
+        Me.TabPageProcessing.Padding = New System.Windows.Forms.Padding(3)
+        Me.TabPageProcessing.Size = New System.Drawing.Size(678, 379)
+        Me.TabPageProcessing.TabIndex = 1
+        Me.TabPageProcessing.Text = "Processing"
+        Me.TabPageProcessing.UseVisualStyleBackColor = True
         '
         'InformationFrame
         '
@@ -1370,11 +1370,11 @@ Partial Class MainForm
         Me.ToolStripSettings.PerformLayout()
         CType(Me.ProgressIndicatorImage, System.ComponentModel.ISupportInitialize).EndInit()
         Me.TabControl1.ResumeLayout(False)
-        Me.TabPage1.ResumeLayout(False)
-        Me.TabPage1.PerformLayout()
+        Me.TabPageRules.ResumeLayout(False)
+        Me.TabPageRules.PerformLayout()
         Me.ToolStripRulesFile.ResumeLayout(False)
         Me.ToolStripRulesFile.PerformLayout()
-        Me.TabPage2.ResumeLayout(False)
+        Me.TabPageProcessing.ResumeLayout(False)
         Me.InformationFrame.ResumeLayout(False)
         Me.InformationFrame.PerformLayout()
         Me.MessageFrame.ResumeLayout(False)

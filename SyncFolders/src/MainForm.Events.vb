@@ -631,7 +631,7 @@ Partial Public Class MainForm
 #Region "Help"
 
 #Disable Warning IDE1006 ' Naming Styles
-  Private Sub SyncFoldersHelp_Click(sender As Object, e As EventArgs) Handles ToolStripSplitButtonHelp.ButtonClick, HelpToolStripMenuItem.Click, HelpToolStripMenuItem1.Click
+  Private Sub SyncFoldersHelp_Click(sender As Object, e As EventArgs) Handles ToolStripSplitButtonHelp.ButtonClick, HelpToolStripMenuItem.Click, HelpHidden.Click
 #Enable Warning IDE1006 ' Naming Styles
     StartSyncFoldersHelp()
   End Sub

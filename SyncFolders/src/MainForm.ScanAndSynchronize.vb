@@ -17,7 +17,7 @@ Partial Public Class MainForm
             Exit Sub
         End If
 
-        TabControl1.SelectedTab = TabPage2
+        TabControl1.SelectedTab = TabPageProcessing
         If pCurrentOptions.DetailsWindowIsVisible Then ShowDetailedWindow()
         FilesForm.StartScanProcess(Rules, CurrentFileNameRules, Scanning)
     End Sub

@@ -178,7 +178,7 @@ Partial Public Class MainForm
 #Region "Tabs and buttons"
 
     Private Sub SelectRulesTabPage()
-        TabControl1.SelectedTab = TabPage1
+        TabControl1.SelectedTab = TabPageRules
     End Sub
 
     Private Sub ComTabRules_Click(ByVal sender As Object, ByVal e As System.EventArgs)
@@ -190,7 +190,7 @@ Partial Public Class MainForm
     ''' Enter starts a scan from either tab, and the rules take the focus on their tab.
     ''' </summary>
     Private Sub TabControl1_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles TabControl1.SelectedIndexChanged
-        If TabControl1.SelectedTab Is TabPage1 Then
+        If TabControl1.SelectedTab Is TabPageRules Then
             AcceptButton = ComTabScan
             Rules.Focus()
         Else

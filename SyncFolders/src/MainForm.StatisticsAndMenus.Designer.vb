@@ -12,8 +12,8 @@ Partial Class MainForm
     Friend WithEvents ComDetails As System.Windows.Forms.Button
     Friend WithEvents ComErrors As System.Windows.Forms.Button
     Friend WithEvents TabControl1 As System.Windows.Forms.TabControl
-    Friend WithEvents TabPage2 As System.Windows.Forms.TabPage
-    Friend WithEvents TabPage1 As System.Windows.Forms.TabPage
+    Friend WithEvents TabPageProcessing As System.Windows.Forms.TabPage
+    Friend WithEvents TabPageRules As System.Windows.Forms.TabPage
     Friend WithEvents LFilesDeleted As System.Windows.Forms.Label
     Friend WithEvents RightMouseEditRule As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ToolTipForButtons As System.Windows.Forms.ToolTip

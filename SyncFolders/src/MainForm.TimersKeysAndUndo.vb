@@ -202,7 +202,7 @@ Partial Public Class MainForm
         WebSiteOptionsForm.Dispose()
     End Sub
 
-    Private Sub MainForm_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown, ToolStripRulesFile.KeyDown, ToolStripSettings.KeyDown, TabControl1.KeyDown, TabPage1.KeyDown, TabPage2.KeyDown
+    Private Sub MainForm_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown, ToolStripRulesFile.KeyDown, ToolStripSettings.KeyDown, TabControl1.KeyDown, TabPageRules.KeyDown, TabPageProcessing.KeyDown
         HandleGenericKeyDownEvent(e)
     End Sub
 

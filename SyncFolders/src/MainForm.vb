@@ -287,14 +287,14 @@ Partial Public Class MainForm
         TabControl1.Anchor = AnchorStyles.Left + AnchorStyles.Right + AnchorStyles.Bottom + AnchorStyles.Top
 
         ' Set the box in which we display all rules so that it is as high as possible; of course, we need to leave enough space for the buttons below
-        Rules.Height = TabPage1.Height - Rules.Location.Y - 2 * VerticalSpace - ComSaveRules.Height
+        Rules.Height = TabPageRules.Height - Rules.Location.Y - 2 * VerticalSpace - ComSaveRules.Height
 
         ' Locate the seven buttons below the rules making sure that each gap between the buttons has the size VerticalSpace of 4 pixels
         ComSaveRules.Location = New Point(ComSaveRules.Location.X, Rules.Location.Y + Rules.Height + VerticalSpace)
         ComTabSynchronize.Location = New Point(ComTabSynchronize.Location.X, ComSaveRules.Location.Y)
         ComTabScan.Location = New Point(ComTabSynchronize.Location.X - ComTabSynchronize.Width - VerticalSpace, ComSaveRules.Location.Y)
-        ' ComDetails and ComErrors sit at the bottom of TabPage2, the processing tab.
-        ComDetails.Location = New Point(ComSaveRules.Location.X, TabPage2.Height - VerticalSpace - ComDetails.Height)
+        ' ComDetails and ComErrors sit at the bottom of TabPageProcessing.
+        ComDetails.Location = New Point(ComSaveRules.Location.X, TabPageProcessing.Height - VerticalSpace - ComDetails.Height)
         ComErrors.Location = New Point(ComDetails.Location.X + ComDetails.Width + VerticalSpace, ComDetails.Location.Y)
         ComTabSynchronizeCopy.Location = New Point(ComTabSynchronizeCopy.Location.X, ComDetails.Location.Y)
         ComTabScanCopy.Location = New Point(ComTabSynchronizeCopy.Location.X - ComTabSynchronizeCopy.Width - VerticalSpace, ComDetails.Location.Y)
@@ -317,13 +317,13 @@ Partial Public Class MainForm
 
         ' This calculation is necessary to fix the minimum size of the form
         Me.Height = TmpGroupBoxForMinimumSizeHeight.Height
-        ' Adding that difference makes TabPage1 as tall as the template box, plus room for one
-        ' button row. For example, template 400 and TabPage1 300 give 400 + 100 + 23 + 8 + 1 =
+        ' Adding that difference makes TabPageRules as tall as the template box, plus room for one
+        ' button row. For example, template 400 and TabPageRules 300 give 400 + 100 + 23 + 8 + 1 =
         ' 532.
-        Me.Height = Me.Height + TmpGroupBoxForMinimumSizeHeight.Height - TabPage1.Height + ComDetails.Height + 2 * VerticalSpace + 1
+        Me.Height = Me.Height + TmpGroupBoxForMinimumSizeHeight.Height - TabPageRules.Height + ComDetails.Height + 2 * VerticalSpace + 1
         Me.Width = TmpGroupBoxForMinimumSizeWidth.Width
-        ' Same two-step method as for the height, so TabPage1 ends as wide as the width template.
-        Me.Width = Me.Width + TmpGroupBoxForMinimumSizeWidth.Width - TabPage1.Width
+        ' Same two-step method as for the height, so TabPageRules ends as wide as the width template.
+        Me.Width = Me.Width + TmpGroupBoxForMinimumSizeWidth.Width - TabPageRules.Width
 
         Me.MinimumSize = New System.Drawing.Size(Me.Width, Me.Height)
         ' The two group boxes only serve as size templates and are hidden once measured.
