@@ -14,7 +14,7 @@ Partial Public Class MainForm
         Dim RuleNumber As Integer
         Dim ColumnIndex As Integer
         Dim NumberOfRules As Integer
-        Dim RuleNumberIncludingDisabledRules As Integer
+        Dim RulesAdded As Integer
         Dim InsertIndex As Integer
         Dim PrefixLength As Integer, SeparatorPosition As Integer
         Dim Index As Integer
@@ -125,7 +125,7 @@ Partial Public Class MainForm
                     NumberOfRules = 0
                 End If
 
-                RuleNumberIncludingDisabledRules = 0
+                RulesAdded = 0
                 ' A replacing open clears the list only when the form is already activated.
                 ' Importing appends after the existing items.
                 If FormAlreadyActivated Then
@@ -574,7 +574,7 @@ Partial Public Class MainForm
                     Rules.Items.Add(ImportedRule)
                     ' Counts every rule added in this call, whether checked or not; this count
                     ' drives AnyRuleImported and the import messages.
-                    RuleNumberIncludingDisabledRules = RuleNumberIncludingDisabledRules + 1
+                    RulesAdded = RulesAdded + 1
                 Next
                 TempRead.Close()
 
@@ -606,20 +606,20 @@ Partial Public Class MainForm
                         AddFileToRecentFileList(iFileName)
                     Else
                         If RuleNumbersLeft Then
-                            If RuleNumberIncludingDisabledRules < 1 Then
+                            If RulesAdded < 1 Then
                                 MessageBoxEx.MsgBoxEx(GetResourceString("Message0023", FileOrFolderWithoutPath(iFileName), Nothing, Nothing), MsgBoxStyle.Information, Nothing)
-                            ElseIf RuleNumberIncludingDisabledRules = 1 Then
+                            ElseIf RulesAdded = 1 Then
                                 MessageBoxEx.MsgBoxEx(GetResourceString("Message0024", FileOrFolderWithoutPath(iFileName), Nothing, Nothing), MsgBoxStyle.Information, Nothing)
                             Else
-                                MessageBoxEx.MsgBoxEx(GetResourceString("Message0025", Format(RuleNumberIncludingDisabledRules, ""), FileOrFolderWithoutPath(iFileName), Nothing), MsgBoxStyle.Information, Nothing)
+                                MessageBoxEx.MsgBoxEx(GetResourceString("Message0025", Format(RulesAdded, ""), FileOrFolderWithoutPath(iFileName), Nothing), MsgBoxStyle.Information, Nothing)
                             End If
                         Else
-                            If RuleNumberIncludingDisabledRules < 1 Then
+                            If RulesAdded < 1 Then
                                 MessageBoxEx.MsgBoxEx(GetResourceString("Message0023", FileOrFolderWithoutPath(iFileName), Nothing, Nothing), MsgBoxStyle.Information, Nothing)
-                            ElseIf RuleNumberIncludingDisabledRules = 1 Then
+                            ElseIf RulesAdded = 1 Then
                                 MessageBoxEx.MsgBoxEx(GetResourceString("Message0021", FileOrFolderWithoutPath(iFileName), Nothing, Nothing), MsgBoxStyle.Information, Nothing)
                             Else
-                                MessageBoxEx.MsgBoxEx(GetResourceString("Message0053", Format(RuleNumberIncludingDisabledRules, ""), FileOrFolderWithoutPath(iFileName), Nothing), MsgBoxStyle.Information, Nothing)
+                                MessageBoxEx.MsgBoxEx(GetResourceString("Message0053", Format(RulesAdded, ""), FileOrFolderWithoutPath(iFileName), Nothing), MsgBoxStyle.Information, Nothing)
                             End If
                         End If
                     End If
@@ -627,7 +627,7 @@ Partial Public Class MainForm
                 End If
                 ' Also set when a RuleStart error stopped the loop, but not when the header is
                 ' missing or an exception occurs.
-                AnyRuleImported = (RuleNumberIncludingDisabledRules > 0)
+                AnyRuleImported = (RulesAdded > 0)
 
             Else
                 ' Without the "AllSyncRules" header the list is left untouched and the result
