@@ -100,7 +100,7 @@ Partial Class FilesForm
         Me.CloseFormOK.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.CloseFormOK.Location = New System.Drawing.Point(857, 323)
         Me.CloseFormOK.Name = "CloseFormOK"
-        Me.CloseFormOK.Size = New System.Drawing.Size(MaximumChildsHavingOwnFolderIcon, 24)
+        Me.CloseFormOK.Size = New System.Drawing.Size(100, 24)
         Me.CloseFormOK.TabIndex = 20
         Me.CloseFormOK.Text = "Close"
         Me.CloseFormOK.UseVisualStyleBackColor = True
@@ -329,7 +329,7 @@ Partial Class FilesForm
         'ColumnHeaderEmpty
         '
         Me.ColumnHeaderEmpty.Text = "Empty"
-        Me.ColumnHeaderEmpty.Width = ColumnIndexRuleNumber
+        Me.ColumnHeaderEmpty.Width = 10
         '
         'ColumnHeaderFileName
         '
@@ -346,7 +346,7 @@ Partial Class FilesForm
         Me.ColumnHeaderFileSizeSource.Tag = "100"
         Me.ColumnHeaderFileSizeSource.Text = "File size"
         Me.ColumnHeaderFileSizeSource.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
-        Me.ColumnHeaderFileSizeSource.Width = MaximumChildsHavingOwnFolderIcon
+        Me.ColumnHeaderFileSizeSource.Width = 100
         '
         'ColumnHeaderFileDateSource
         '
@@ -369,7 +369,7 @@ Partial Class FilesForm
         Me.ColumnHeaderFileSizeTarget.Tag = "100"
         Me.ColumnHeaderFileSizeTarget.Text = "File size"
         Me.ColumnHeaderFileSizeTarget.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
-        Me.ColumnHeaderFileSizeTarget.Width = MaximumChildsHavingOwnFolderIcon
+        Me.ColumnHeaderFileSizeTarget.Width = 100
         '
         'ColumnHeaderFileDateTarget
         '
@@ -422,8 +422,8 @@ Partial Class FilesForm
         Me.ComSynchronize.Enabled = False
         Me.ComSynchronize.Location = New System.Drawing.Point(751, 323)
         Me.ComSynchronize.Name = "ComSynchronize"
-        Me.ComSynchronize.Size = New System.Drawing.Size(MaximumChildsHavingOwnFolderIcon, 24)
-        Me.ComSynchronize.TabIndex = ColumnIndexRuleNumber
+        Me.ComSynchronize.Size = New System.Drawing.Size(100, 24)
+        Me.ComSynchronize.TabIndex = 10
         Me.ComSynchronize.Text = "Sync"
         Me.ComSynchronize.UseVisualStyleBackColor = True
         '
@@ -435,7 +435,7 @@ Partial Class FilesForm
         Me.ViewOptions.ImageAlign = System.Drawing.ContentAlignment.MiddleRight
         Me.ViewOptions.Location = New System.Drawing.Point(645, 323)
         Me.ViewOptions.Name = "ViewOptions"
-        Me.ViewOptions.Size = New System.Drawing.Size(MaximumChildsHavingOwnFolderIcon, 24)
+        Me.ViewOptions.Size = New System.Drawing.Size(100, 24)
         Me.ViewOptions.TabIndex = 31
         Me.ViewOptions.Text = "View "
         Me.ViewOptions.UseVisualStyleBackColor = True

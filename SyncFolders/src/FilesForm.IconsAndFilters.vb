@@ -156,12 +156,12 @@ Partial Public Class FilesForm
       If CInt(FilesView.Columns(3).Tag) > 0 Then
         FilesView.Columns(3).Width = CInt(FilesView.Columns(3).Tag)
       Else
-        FilesView.Columns(3).Width = MaximumChildsHavingOwnFolderIcon
+        FilesView.Columns(3).Width = 100
       End If
       If CInt(FilesView.Columns(7).Tag) > 0 Then
         FilesView.Columns(7).Width = CInt(FilesView.Columns(7).Tag)
       Else
-        FilesView.Columns(7).Width = MaximumChildsHavingOwnFolderIcon
+        FilesView.Columns(7).Width = 100
       End If
 
     Else
@@ -473,7 +473,7 @@ Partial Public Class FilesForm
       IconInfo.ImageIndex = SystemImageListManager.GetSystemIconIndex(IconInfo.FileOrFolderName, True, False, False, IconInfo.IsSymBolicLinkOrJunction)
       IconInfo.SelectedImageIndex = SystemImageListManager.GetSystemIconIndex(IconInfo.FileOrFolderName, True, False, True, IconInfo.IsSymBolicLinkOrJunction)
     End If
-    Worker.ReportProgress(MaximumChildsHavingOwnFolderIcon)
+    Worker.ReportProgress(100)
     Return IconInfo
   End Function
 

@@ -598,9 +598,9 @@ Partial Public Class FilesForm
                     SortText = ""
                 Else
                     ' An OLE Automation date has the day count as its integer part and the time of
-                    ' day as its fraction. It is rounded to ColumnIndexRuleNumber decimals, and
+                    ' day as its fraction. It is rounded to 10 decimals, and
                     ' folders get an empty sort text.
-                    SortText = Math.Round(CurrentResult.SourceFileDate.ToOADate, ColumnIndexRuleNumber)
+                    SortText = Math.Round(CurrentResult.SourceFileDate.ToOADate, 10)
                 End If
             Case 5 'Col_Sync_Action
                 ' Sorts by the enum's numeric value, not by its displayed text, right-aligned like
@@ -621,7 +621,7 @@ Partial Public Class FilesForm
                 If CurrentResult.IsFolderAction Then
                     SortText = ""
                 Else
-                    SortText = Math.Round(CurrentResult.TargetFileDate.ToOADate, ColumnIndexRuleNumber)
+                    SortText = Math.Round(CurrentResult.TargetFileDate.ToOADate, 10)
                 End If
 
             Case 9 'Col_Result_Message
