@@ -304,7 +304,7 @@ Partial Public Class FilesForm
         Dim Counter As Integer
         Dim SyncResult As SynchronizationResult
         Dim SetParentFoldersToCreateNew, SetParentFoldersToCreateOpposite, SetParentFoldersToBeSynced As Boolean
-        Dim PreviousReferenceToTreeNode, CurrentReferenceToTreeNode As String
+        Dim FolderPath, CurrentReferenceToTreeNode As String
 
         ' True when the changed item will exist on the source side afterwards, so every parent
         ' folder must exist there too. This happens when the new action writes to the source, or
@@ -356,13 +356,13 @@ Partial Public Class FilesForm
         For Counter = 0 To FoundResultsArray.Count - 1
             SyncResult = FoundResultsArray.Item(Counter)
             If SyncResult.IsFolderAction Then
-                PreviousReferenceToTreeNode = SyncResult.ReferenceToTreeNode.ToLower & "\" & SyncResult.ShortName.ToLower
+                FolderPath = SyncResult.ReferenceToTreeNode.ToLower & "\" & SyncResult.ShortName.ToLower
                 ' A folder's own path is ReferenceToTreeNode\ShortName. It is a parent when that
                 ' path equals the item's ReferenceToTreeNode, or is a prefix of it followed by
                 ' "\". The changed item itself never matches, because its own path is longer than
                 ' its ReferenceToTreeNode. The trailing "\" keeps "docs" from matching "docs2".
-                If (PreviousReferenceToTreeNode.Length < CurrentReferenceToTreeNode.Length AndAlso PreviousReferenceToTreeNode & "\" = Mid(CurrentReferenceToTreeNode, 1, PreviousReferenceToTreeNode.Length + 1)) Or
-                                PreviousReferenceToTreeNode.Length = CurrentReferenceToTreeNode.Length And PreviousReferenceToTreeNode = Mid(CurrentReferenceToTreeNode, 1, PreviousReferenceToTreeNode.Length) Then
+                If (FolderPath.Length < CurrentReferenceToTreeNode.Length AndAlso FolderPath & "\" = Mid(CurrentReferenceToTreeNode, 1, FolderPath.Length + 1)) Or
+                                FolderPath.Length = CurrentReferenceToTreeNode.Length And FolderPath = Mid(CurrentReferenceToTreeNode, 1, FolderPath.Length) Then
                     'The folder is a parent folder.
                     If SetParentFoldersToBeSynced Then
                         Select Case SyncResult.SyncAction

@@ -82,16 +82,16 @@ Partial Public Class FilesForm
     ''' as it is.
     ''' </summary>
     Private Sub FillSynchronizationResultForMatchingFiles()
-        Dim PrimaryKeyOfMatchingFile As Integer
+        Dim ResultIndex As Integer
         Dim SyncResultPosition As Integer
 
-        For PrimaryKeyOfMatchingFile = 0 To FoundResultsArray.Count - 1
-            If FoundResultsArray(PrimaryKeyOfMatchingFile).PrimaryKeyOfMatchingFile <> "" Then
-                If ResultArrayContains(FoundResultsArray(PrimaryKeyOfMatchingFile).PrimaryKeyOfMatchingFile, SyncResultPosition) Then
-                    FoundResultsArray(PrimaryKeyOfMatchingFile).MatchingSyncResult = FoundResultsArray(SyncResultPosition)
+        For ResultIndex = 0 To FoundResultsArray.Count - 1
+            If FoundResultsArray(ResultIndex).PrimaryKeyOfMatchingFile <> "" Then
+                If ResultArrayContains(FoundResultsArray(ResultIndex).PrimaryKeyOfMatchingFile, SyncResultPosition) Then
+                    FoundResultsArray(ResultIndex).MatchingSyncResult = FoundResultsArray(SyncResultPosition)
                 End If
             End If
-        Next PrimaryKeyOfMatchingFile
+        Next ResultIndex
 
     End Sub
 
@@ -391,7 +391,7 @@ Partial Public Class FilesForm
         Dim HorzOffset As Integer ' Offset by which FilesView is changed.
         Dim DeltaForBeginColumn As Integer 'Portion that start or end columns will be extended.
         Dim DeltaForFinColumn As Integer
-        Dim PrevRuleNumberIndex As Integer
+        Dim LastColumnIndex As Integer
 
         ' Stopped first, so each size change is handled once.
         FilesViewSizeHasChangedTimer.Enabled = False
@@ -411,9 +411,9 @@ Partial Public Class FilesForm
         ' Widens the last column by one and shrinks it back. Its net width is unchanged, but
         ' ColumnWidthChanged fires for it before the filters are placed against the new column
         ' layout.
-        PrevRuleNumberIndex = FilesView.Columns.Count - 1
-        FilesView.Columns(PrevRuleNumberIndex).Width = FilesView.Columns(PrevRuleNumberIndex).Width + 1
-        FilesView.Columns(PrevRuleNumberIndex).Width = FilesView.Columns(PrevRuleNumberIndex).Width - 1
+        LastColumnIndex = FilesView.Columns.Count - 1
+        FilesView.Columns(LastColumnIndex).Width = FilesView.Columns(LastColumnIndex).Width + 1
+        FilesView.Columns(LastColumnIndex).Width = FilesView.Columns(LastColumnIndex).Width - 1
 
         SetFiltersOnProperPosition()
 

@@ -280,19 +280,19 @@ Partial Public Class FilesForm
   ''' </summary>
   Private Function MakePathForTree(RuleNumber As String, RelativeNameWithoutShortName As String, IsFolder As Boolean, ShortName As String) As String
     Dim TotalFullPath As String
-    Dim CompareString As String
+    Dim RelativePath As String
     TotalFullPath = RuleLabel & " " & RuleNumber
     If IsFolder Then
       If Len(RelativeNameWithoutShortName) > 0 Then
-        CompareString = RelativeNameWithoutShortName & "\" & ShortName
+        RelativePath = RelativeNameWithoutShortName & "\" & ShortName
       Else
-        CompareString = ShortName
+        RelativePath = ShortName
       End If
     Else
-      CompareString = RelativeNameWithoutShortName
+      RelativePath = RelativeNameWithoutShortName
     End If
-    If Len(CompareString) > 0 Then
-      TotalFullPath = TotalFullPath & "\" & CompareString
+    If Len(RelativePath) > 0 Then
+      TotalFullPath = TotalFullPath & "\" & RelativePath
     End If
     Return TotalFullPath
   End Function
@@ -494,15 +494,15 @@ Partial Public Class FilesForm
   Private Function GetListviewHeaderHeight(FilesView As ListView) As Integer
     ' Gets the header control of the list view. The height is 0 if there is no header or its
     ' rectangle can't be read.
-    Dim ListViewHandle As Integer = SendMessage(CInt(FilesView.Handle), LVM_GETHEADER, 0, 0)
-    Dim ListViewRect As RECT = New RECT()
+    Dim HeaderHandle As Integer = SendMessage(CInt(FilesView.Handle), LVM_GETHEADER, 0, 0)
+    Dim HeaderRect As RECT = New RECT()
 
     GetListviewHeaderHeight = 0
     ' Check for valid handle
-    If ListViewHandle > 0 Then
+    If HeaderHandle > 0 Then
       ' Get the header rectangle area
-      If GetWindowRect(New System.Runtime.InteropServices.HandleRef(Nothing, CType(ListViewHandle, IntPtr)), ListViewRect) Then
-        GetListviewHeaderHeight = ListViewRect.Bottom - ListViewRect.Top
+      If GetWindowRect(New System.Runtime.InteropServices.HandleRef(Nothing, CType(HeaderHandle, IntPtr)), HeaderRect) Then
+        GetListviewHeaderHeight = HeaderRect.Bottom - HeaderRect.Top
       End If
     End If
   End Function

@@ -148,7 +148,7 @@ Partial Public Class FilesForm
     Private Sub FilesView_MouseDoubleClick(sender As System.Object, e As System.Windows.Forms.MouseEventArgs) Handles FilesView.MouseDoubleClick
         Dim IndexOfSelectedItem As Integer
         Dim CurrentNode As TreeNode
-        Dim CurrentAction As SynchronizationResult
+        Dim CurrentResult As SynchronizationResult
         Dim ItemSelected As Boolean
         Dim i As Integer
         ' Exceptions are swallowed so a double-click never raises out of the handler.
@@ -159,12 +159,12 @@ Partial Public Class FilesForm
             End If
             ItemSelected = False
             If ShowResultsInTreeView() Then
-                CurrentAction = FoundResultsArray(FoundVisibleResultLinksArray(IndexOfSelectedItem).PositionOfSyncResultInTotalArray)
+                CurrentResult = FoundResultsArray(FoundVisibleResultLinksArray(IndexOfSelectedItem).PositionOfSyncResultInTotalArray)
 
                 ' In tree mode, double-clicking a folder row selects its tree node instead of
                 ' opening anything. The node key is looked up in lower case.
-                If CurrentAction.IsFolderAction AndAlso TreeNodeListContains((CurrentAction.ReferenceToTreeNode & "\" & CurrentAction.ShortName).ToLower, i) Then
-                    CurrentNode = MakeAndOrGetTreeNode(CurrentAction.ReferenceToTreeNode & "\" & CurrentAction.ShortName, False)
+                If CurrentResult.IsFolderAction AndAlso TreeNodeListContains((CurrentResult.ReferenceToTreeNode & "\" & CurrentResult.ShortName).ToLower, i) Then
+                    CurrentNode = MakeAndOrGetTreeNode(CurrentResult.ReferenceToTreeNode & "\" & CurrentResult.ShortName, False)
                     If Not IsNothing(CurrentNode) Then
                         Me.TreeView1.SelectedNode = CurrentNode
                         ItemSelected = True
@@ -212,7 +212,7 @@ Partial Public Class FilesForm
 
     Private Sub DrawProgressBarForListViewItem()
         Dim IndexOfItemToDrawProgress As Integer
-        Dim CurrentAction As SynchronizationResult
+        Dim CurrentResult As SynchronizationResult
         Dim CurrentItem As ListViewItem
         Dim ItemRectangle As System.Drawing.Rectangle
         ' The bar shows only while processing and for a progress strictly between 0 and 100.
@@ -223,12 +223,12 @@ Partial Public Class FilesForm
         End If
         ' The item being processed is the last result appended. Any other item, or one filtered
         ' out of the view, gets no bar.
-        CurrentAction = FoundResultsArray(FoundResultsArray.Count - 1)
-        If CurrentAction.PrimaryKey <> KeyOfItemCurrentlyBeingProcessed Then
+        CurrentResult = FoundResultsArray(FoundResultsArray.Count - 1)
+        If CurrentResult.PrimaryKey <> KeyOfItemCurrentlyBeingProcessed Then
             LVProgressBar.Visible = False
             Exit Sub
         End If
-        If Not ItemWithCurrentKeyIsVisible(CurrentAction.PrimaryKey) Then
+        If Not ItemWithCurrentKeyIsVisible(CurrentResult.PrimaryKey) Then
             LVProgressBar.Visible = False
             Exit Sub
         End If

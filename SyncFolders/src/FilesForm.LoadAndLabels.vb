@@ -94,17 +94,17 @@ Partial Public Class FilesForm
     ''' </summary>
     Private Sub FillRulesRulesCollectionAscending(ByVal iRulesView As System.Windows.Forms.ListView)
         Dim Find As Integer
-        Dim Control As Integer
+        Dim RuleIndex As Integer
         Dim NewItem, SearchItem As System.Windows.Forms.ListViewItem
         Dim Added As Boolean
 
         RulesCollection.Clear()
-        For Control = 0 To iRulesView.Items.Count - 1
-            If iRulesView.Items(Control).Checked Then
+        For RuleIndex = 0 To iRulesView.Items.Count - 1
+            If iRulesView.Items(RuleIndex).Checked Then
                 NewItem = New System.Windows.Forms.ListViewItem()
                 ' The clone is stored, so the collection holds its own items rather than the ones
                 ' owned by the rules view.
-                NewItem = MainForm.CloneRule(iRulesView.Items(Control))
+                NewItem = MainForm.CloneRule(iRulesView.Items(RuleIndex))
                 Added = False
                 For Find = 1 To RulesCollection.Count
                     SearchItem = CType(RulesCollection.Item(Find), System.Windows.Forms.ListViewItem)
@@ -123,7 +123,7 @@ Partial Public Class FilesForm
                 Next Find
                 If Not Added Then RulesCollection.Add(NewItem, RuleLabel & " " & NewItem.SubItems(1).Text.ToString)
             End If
-        Next Control
+        Next RuleIndex
     End Sub
 
     ''' <summary>

@@ -191,7 +191,7 @@ Partial Public Class FilesForm
         Dim TemporaryListViewItemInfo As New LISTVIEW_ITEM_INFORMATION
         Dim FoundSyncResult As SynchronizationResult
         Dim FullPathNodePrimaryKey, ReferenceToTreeNode, FullPathOfSelectedNode As String
-        Dim NewItemAdded, SelectedNodeHasChanged As Boolean, FirstSearchKey, CreateDetailFolder As Boolean, NewArrayIndex As Integer
+        Dim NewItemAdded, SelectedNodeHasChanged As Boolean, IsFirstBatch, RebuildVisibleList As Boolean, NewArrayIndex As Integer
 
         Dim TreeNodeOfRuleMustBeExpanded As Boolean = False
         Dim IsSymBolicLinkOrJunction As Boolean
@@ -199,7 +199,7 @@ Partial Public Class FilesForm
         SelectedNodeHasChanged = False
         TreeNodeOfRuleMustBeExpanded = False
         ' True when no results were held before this batch, i.e. the first batch of a run.
-        FirstSearchKey = (FoundResultsArray.Count = 0)
+        IsFirstBatch = (FoundResultsArray.Count = 0)
 
         KeyOfItemCurrentlyBeingProcessed = Progress.StatisticsKeyOfItemCurrentlyBeingProcessed
         If Not Progress.ReportStatisticsOnly AndAlso Progress.ListViewItemArray.Count > 0 Then
@@ -294,7 +294,7 @@ Partial Public Class FilesForm
                         ' Inserting before the end shifts existing entries, so the visible link
                         ' list must be rebuilt.
                         If NewArrayIndex < FoundResultsArray.Count Then
-                            CreateDetailFolder = True
+                            RebuildVisibleList = True
                             ' we must retree the top node incase all new results are added outside of the expanded top node
                         End If
                         FoundResultsArray.Insert(NewArrayIndex, FoundSyncResult)
@@ -306,10 +306,10 @@ Partial Public Class FilesForm
                         FullPathOfSelectedNode = GetFullPathOfSelectedNode().ToLower
                     End If
 
-                    If Not CreateDetailFolder Then
+                    If Not RebuildVisibleList Then
                         ' The comparison ignores case. The list is rebuilt when the new result
                         ' belongs to the node currently shown.
-                        CreateDetailFolder = (ShowResultsInTreeView()) And (FullPathOfSelectedNode = ReferenceToTreeNode.ToLower)
+                        RebuildVisibleList = (ShowResultsInTreeView()) And (FullPathOfSelectedNode = ReferenceToTreeNode.ToLower)
                     End If
 
                     SelectedNodeHasChanged = False
@@ -322,7 +322,7 @@ Partial Public Class FilesForm
                         ' This is True only for the first batch of a run. The node of the first
                         ' result is selected once, and later batches leave the user's selection
                         ' alone.
-                        If FirstSearchKey Then
+                        If IsFirstBatch Then
                             Try
                                 'Windows.Forms.TreeView.selectedNode is not the property to insert but the retrieve!
                                 If FullPathOfSelectedNode <> FoundSyncResult.ReferenceToTreeNode.ToLower Then
@@ -342,7 +342,7 @@ Partial Public Class FilesForm
                             TreeView1.Nodes(RuleLabel + " " + FoundSyncResult.RuleNumber).Expand()
                         End If
 
-                        If CreateDetailFolder Then
+                        If RebuildVisibleList Then
                             FillFoundVisibleResultLinksArray(GetSelectedNode, True, True)    'moved after creation
                         End If
                     Else
@@ -396,7 +396,7 @@ Partial Public Class FilesForm
         Dim DirectoryToAdd, FolderForIcon, TempSourceKeyOfCurrentDirectory, TempTargetKeyOfCurrentDirectory As String
         Dim CompleteFolderPathAdded As Boolean
         Dim TreeNodeFound As Boolean
-        Dim LocationFolderIconInformationList, LocationInsertionNewFolder As Integer
+        Dim ChildNodeIndex, LocationInsertionNewFolder As Integer
         Dim IconInformation As ICON_INFORMATION
         Dim CurrentTreeNode As TreeNode
         Dim TreeNodeListInformation As TREE_NODELIST_INFORMATION
@@ -509,16 +509,16 @@ Partial Public Class FilesForm
                         'Add the node (folder icon must be retrieved)
                         If IsExpanded Then
                             IconInformation.CurrentKey = ""
-                            If Not TreeNodeContainsTextName(CurrentTreeNode, DirectoryToAdd, LocationFolderIconInformationList) Then
+                            If Not TreeNodeContainsTextName(CurrentTreeNode, DirectoryToAdd, ChildNodeIndex) Then
                                 'the added folder might be present in different executions (e.g. no need to check for an icon)
                                 LocationInsertionNewFolder = GetTreeNodeListIndex(KeyOfCurrentDirectory.ToLower + "\" + DirectoryToAdd.ToLower)
                                 TreeNodeListInformation = TreeNodeList(LocationInsertionNewFolder)
 
                                 'Key contains complete path and file name.
-                                CurrentTreeNode.Nodes.Insert(LocationFolderIconInformationList, KeyOfCurrentDirectory + "\" + DirectoryToAdd, DirectoryToAdd, -1, -1)
+                                CurrentTreeNode.Nodes.Insert(ChildNodeIndex, KeyOfCurrentDirectory + "\" + DirectoryToAdd, DirectoryToAdd, -1, -1)
 
                                 If TreeNodeListInformation.ImageIndex = -1 Then   'no specific icon found
-                                    CurrentTreeNode.Nodes(LocationFolderIconInformationList).ImageIndex = SystemImageListManager.DefaultFolderIconIndex  'default icon for folder action
+                                    CurrentTreeNode.Nodes(ChildNodeIndex).ImageIndex = SystemImageListManager.DefaultFolderIconIndex  'default icon for folder action
 
                                     'Suppose most subfolder do not have a foldericon.  
                                     If CurrentTreeNode.Nodes.Count <= MaximumChildsHavingOwnFolderIcon Then
@@ -530,16 +530,16 @@ Partial Public Class FilesForm
                                         IconInformation.IsSymBolicLinkOrJunction = IsSymBolicLinkOrJunction
                                     End If
                                 Else    'the icon is already retrieved for the TreeNodeList we will use this information
-                                    CurrentTreeNode.Nodes(LocationFolderIconInformationList).ImageIndex = TreeNodeListInformation.ImageIndex
-                                    CurrentTreeNode.Nodes(LocationFolderIconInformationList).SelectedImageIndex = TreeNodeListInformation.SelectedImageIndex
+                                    CurrentTreeNode.Nodes(ChildNodeIndex).ImageIndex = TreeNodeListInformation.ImageIndex
+                                    CurrentTreeNode.Nodes(ChildNodeIndex).SelectedImageIndex = TreeNodeListInformation.SelectedImageIndex
                                 End If
-                                CurrentTreeNode.Nodes(LocationFolderIconInformationList).ContextMenuStrip = RightMouseClickTreeNode
+                                CurrentTreeNode.Nodes(ChildNodeIndex).ContextMenuStrip = RightMouseClickTreeNode
                                 'rule must be expanded only if it contains no child item till now
                                 If Not TreeNodeOfRuleMustBeExpanded AndAlso CurrentTreeNode.Level = 0 AndAlso CurrentTreeNode.Nodes.Count = 1 AndAlso Not CurrentTreeNode.IsExpanded Then
                                     TreeNodeOfRuleMustBeExpanded = True
                                 End If
                             End If
-                            CurrentTreeNode = CurrentTreeNode.Nodes(LocationFolderIconInformationList)
+                            CurrentTreeNode = CurrentTreeNode.Nodes(ChildNodeIndex)
                             If IconInformation.CurrentKey <> "" Then
                                 ItemsToRetrieveImageIndex.Add(IconInformation)
 

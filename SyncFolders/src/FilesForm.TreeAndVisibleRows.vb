@@ -114,22 +114,22 @@ Partial Public Class FilesForm
     ''' everything below the node.
     ''' </summary>
     Private Sub ChangeActionFromFolderInTree(ByVal ActionTaken As String)
-        Dim ComeHere As Boolean
+        Dim FolderEntryFound As Boolean
         Dim FolderAction As SynchronizationResult
         If Not IsNothing(TreeView1.SelectedNode) AndAlso Not (CurrentSimulateOnly = False Or ShowResultsInTreeView() = False) Then
-            ComeHere = False
+            FolderEntryFound = False
             ' A folder's own entry is matched by its parent's path plus its short name. A root
             ' node has no parent, so it always takes the subtree branch.
             If Not IsNothing(TreeView1.SelectedNode.Parent) Then
                 For i = 0 To FoundResultsArray.Count - 1
                     FolderAction = FoundResultsArray(i)
                     If FolderAction.IsFolderAction = True AndAlso (FolderAction.ReferenceToTreeNode.ToLower = TreeView1.SelectedNode.Parent.FullPath.ToLower And FolderAction.ShortName.ToLower = TreeView1.SelectedNode.Text.ToLower) Then
-                        ComeHere = True
+                        FolderEntryFound = True
                         Exit For
                     End If
                 Next
             End If
-            If ComeHere Then
+            If FolderEntryFound Then
                 If ActionTaken = "NoAction" Then
                     StartActionChange(FolderAction, SynchronizationResult.SYNC_RESULT_ACTION.NoAction)
                 ElseIf ActionTaken = "ActionLastScan" Then
@@ -243,7 +243,7 @@ Partial Public Class FilesForm
         Dim CurrentResult As SynchronizationResult
         Dim CurrentListViewLink As ListViewLinkToSyncResult
         Dim TextSelectedNodeName As String
-        Dim ComeHere As Boolean
+        Dim ResultIsVisible As Boolean
         Dim ResultIndex As Integer
         Dim positionInList As Integer
 
@@ -285,12 +285,12 @@ Partial Public Class FilesForm
                 ' In tree mode only results that reference the selected folder are shown, compared
                 ' case-insensitively; the filters decide for the rest.
                 If ShowResultsInTreeView() AndAlso CurrentResult.ReferenceToTreeNode.ToLower <> TextSelectedNodeName Then
-                    ComeHere = False
+                    ResultIsVisible = False
                 Else
-                    ComeHere = ResultMustBeVisibleDueToFilters(CurrentResult.SyncAction, CurrentResult.IsError)
+                    ResultIsVisible = ResultMustBeVisibleDueToFilters(CurrentResult.SyncAction, CurrentResult.IsError)
                 End If
 
-                If ComeHere Then
+                If ResultIsVisible Then
                     ' Existing link entries are reused by position, and new ones are appended only
                     ' past the end. The surplus is trimmed after the loop.
                     If positionInList < FoundVisibleResultLinksArray.Count Then
@@ -398,7 +398,7 @@ Partial Public Class FilesForm
         Dim TreeNodeText As String
         Try
             ReturnTreeNode = Nothing
-            Dim SetBackNodeCounter As Integer
+            Dim ChildIndex As Integer
 
             ' The trailing slash makes the last segment end at a slash like all the others, so the
             ' loop reads it too.
@@ -417,8 +417,8 @@ Partial Public Class FilesForm
                     If Not ReturnTreeNode.IsExpanded AndAlso Not NodeForSureAlreadyExists Then
                         ReturnTreeNode.Expand()
                     End If
-                    If TreeNodeContainsTextName(ReturnTreeNode, Mid(FullPathWithBackSlash, PosBegin, PosEind - PosBegin), SetBackNodeCounter) = True Then
-                        ReturnTreeNode = ReturnTreeNode.Nodes(SetBackNodeCounter)
+                    If TreeNodeContainsTextName(ReturnTreeNode, Mid(FullPathWithBackSlash, PosBegin, PosEind - PosBegin), ChildIndex) = True Then
+                        ReturnTreeNode = ReturnTreeNode.Nodes(ChildIndex)
                     Else
                         ReturnTreeNode = Nothing
                         Exit Do
