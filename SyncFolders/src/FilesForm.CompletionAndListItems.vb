@@ -332,25 +332,25 @@ Partial Public Class FilesForm
     Private Sub FilesView_ColumnWidthChanged(ByVal sender As Object, ByVal e As System.Windows.Forms.ColumnWidthChangedEventArgs) Handles FilesView.ColumnWidthChanged
 
         Select Case e.ColumnIndex
-            Case 5 'Image Without SubItem Text
+            Case ColumnIndexActionIcon 'Image Without SubItem Text
                 ' Column 5 only carries the icon, so its width is held at 32.
-                If FilesView.Columns(5).Width <> 32 Then
-                    FilesView.Columns(5).Width = 32
+                If FilesView.Columns(ColumnIndexActionIcon).Width <> 32 Then
+                    FilesView.Columns(ColumnIndexActionIcon).Width = 32
                 End If
-            Case 3
-                HandleColumnWidthChangeForPersonalizedColumns(3, MenuViewOptionsShowFileSize.Checked)
-            Case 4
-                HandleColumnWidthChangeForPersonalizedColumns(4, MenuViewOptionsShowFileDate.Checked)
-            Case 7
-                HandleColumnWidthChangeForPersonalizedColumns(7, MenuViewOptionsShowFileSize.Checked)
-            Case 8
-                HandleColumnWidthChangeForPersonalizedColumns(8, MenuViewOptionsShowFileDate.Checked)
-            Case 9
-                HandleColumnWidthChangeForPersonalizedColumns(9, MenuViewOptionsShowResultMessage.Checked)
+            Case ColumnIndexFileSizeSource
+                HandleColumnWidthChangeForPersonalizedColumns(ColumnIndexFileSizeSource, MenuViewOptionsShowFileSize.Checked)
+            Case ColumnIndexFileDateSource
+                HandleColumnWidthChangeForPersonalizedColumns(ColumnIndexFileDateSource, MenuViewOptionsShowFileDate.Checked)
+            Case ColumnIndexFileSizeTarget
+                HandleColumnWidthChangeForPersonalizedColumns(ColumnIndexFileSizeTarget, MenuViewOptionsShowFileSize.Checked)
+            Case ColumnIndexFileDateTarget
+                HandleColumnWidthChangeForPersonalizedColumns(ColumnIndexFileDateTarget, MenuViewOptionsShowFileDate.Checked)
+            Case ColumnIndexResultMessage
+                HandleColumnWidthChangeForPersonalizedColumns(ColumnIndexResultMessage, MenuViewOptionsShowResultMessage.Checked)
             Case ColumnIndexRuleNumber
                 HandleColumnWidthChangeForPersonalizedColumns(ColumnIndexRuleNumber, MenuViewOptionsShowRuleNumber.Checked)
         End Select
-        If e.ColumnIndex = 0 Then
+        If e.ColumnIndex = ColumnIndexEmptyColumn Then
             If FilesView.Columns(e.ColumnIndex).Width > 0 Then FilesView.Columns(e.ColumnIndex).Width = 0 'Some functions keep getting it visible, this DOES stop it for ever
         End If
         ' Saves only nonzero widths, so hiding a column does not overwrite the width it gets back
@@ -405,8 +405,8 @@ Partial Public Class FilesForm
             ' to the offset.
             DeltaForBeginColumn = HorzOffset / 2
             DeltaForFinColumn = HorzOffset - DeltaForBeginColumn
-            FilesView.Columns(2).Width = Max(40, FilesView.Columns(2).Width + DeltaForBeginColumn)
-            FilesView.Columns(6).Width = Max(40, FilesView.Columns(6).Width + DeltaForFinColumn)
+            FilesView.Columns(ColumnIndexRelativeSourceFolder).Width = Max(40, FilesView.Columns(ColumnIndexRelativeSourceFolder).Width + DeltaForBeginColumn)
+            FilesView.Columns(ColumnIndexRelativeTargetFolder).Width = Max(40, FilesView.Columns(ColumnIndexRelativeTargetFolder).Width + DeltaForFinColumn)
         End If
         ' Widens the last column by one and shrinks it back. Its net width is unchanged, but
         ' ColumnWidthChanged fires for it before the filters are placed against the new column
@@ -493,7 +493,7 @@ Partial Public Class FilesForm
 
         ' Every sub item has already copied the item colors. Only column 5 gets transparent text,
         ' so just its description text is hidden and the icon stays visible.
-        MakeListViewItem.SubItems(5).ForeColor = Color.Transparent 'Required no background color in one column and not for all because that color would be visible
+        MakeListViewItem.SubItems(ColumnIndexActionIcon).ForeColor = Color.Transparent 'Required no background color in one column and not for all because that color would be visible
         If ItemIndex = 3 Then
             ImageIndexPos = -1
         End If

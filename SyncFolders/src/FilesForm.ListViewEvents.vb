@@ -242,8 +242,8 @@ Partial Public Class FilesForm
         ' The bar fills the right quarter of column 1. For example, a column width of 200 gives a
         ' width of 50 and a left of item left + 149. The "/" yields a Double that is rounded on
         ' assignment.
-        LVProgressBar.Width = FilesView.Columns(1).Width / 4
-        LVProgressBar.Location = New Point(ItemRectangle.Left + FilesView.Columns(1).Width - LVProgressBar.Width - 1, ItemRectangle.Top + 1)
+        LVProgressBar.Width = FilesView.Columns(ColumnIndexName).Width / 4
+        LVProgressBar.Location = New Point(ItemRectangle.Left + FilesView.Columns(ColumnIndexName).Width - LVProgressBar.Width - 1, ItemRectangle.Top + 1)
         LVProgressBar.Height = ItemRectangle.Height - 3
         LVProgressBar.ProgressValue = Int(ProgressPercentageCurrentFile)
         ' Index 0 is the first row, so even indexes use the odd-row colour. Selected rows that

@@ -11,18 +11,18 @@ Partial Public Class FilesForm
 #Region "FilesView"
     Private Sub FilesView_DrawSubItem(ByVal sender As Object, ByVal e As System.Windows.Forms.DrawListViewSubItemEventArgs) Handles FilesView.DrawSubItem
         ' Painting column 1 of any row also redraws the embedded progress bar.
-        If e.ColumnIndex = 1 Then
+        If e.ColumnIndex = ColumnIndexName Then
             DrawProgressBarForListViewItem()
         End If
 
-        If e.ColumnIndex = 5 Then
+        If e.ColumnIndex = ColumnIndexActionIcon Then
             Dim ButtonBounds As Rectangle
             Dim Icon As Icon = Nothing
             Dim CurrentResult As New SynchronizationResult
             ' e.ItemIndex is the row in the virtual list. FoundVisibleResultLinksArray maps it to
             ' a position in FoundResultsArray, so every visible row index needs an entry there.
             CurrentResult = FoundResultsArray(FoundVisibleResultLinksArray(e.ItemIndex).PositionOfSyncResultInTotalArray)
-            If e.ColumnIndex = 5 Then
+            If e.ColumnIndex = ColumnIndexActionIcon Then
                 Select Case CurrentResult.SyncAction
                     Case SynchronizationResult.SYNC_RESULT_ACTION.ConflictJunctionDifference
                         Icon = My.Resources.Sync_Result_Conflict
@@ -71,7 +71,7 @@ Partial Public Class FilesForm
 
             ButtonBounds = New Rectangle(e.Bounds.X, e.Bounds.Y, e.Bounds.Width, e.Bounds.Height)
 
-            If e.ColumnIndex = 5 Then
+            If e.ColumnIndex = ColumnIndexActionIcon Then
                 ' Math.Round rounds halves to even, so the 0.1 pushes exact halves upward. A
                 ' 21-pixel row with a 16-pixel icon gives 2.5, which would round to 2 but becomes
                 ' 2.6 and rounds to 3. Icon is read here, so every SyncAction value needs its own
@@ -116,12 +116,12 @@ Partial Public Class FilesForm
                         ' first larger item, which keeps the collection in ascending order. Two
                         ' checked rules with the same text in column 1 produce the same key, and
                         ' Collection.Add raises an error on a duplicate key.
-                        RulesCollection.Add(NewItem, RuleLabel & " " & NewItem.SubItems(1).Text.ToString, Find)
+                        RulesCollection.Add(NewItem, RuleLabel & " " & NewItem.SubItems(1).Text, Find)
                         Added = True
                         Exit For
                     End If
                 Next Find
-                If Not Added Then RulesCollection.Add(NewItem, RuleLabel & " " & NewItem.SubItems(1).Text.ToString)
+                If Not Added Then RulesCollection.Add(NewItem, RuleLabel & " " & NewItem.SubItems(1).Text)
             End If
         Next RuleIndex
     End Sub
@@ -344,7 +344,7 @@ Partial Public Class FilesForm
             ShowTargetItemInExplorer.Visible = True
         End If
 
-        CurrentResult = CType(FoundResultsArray(FoundVisibleResultLinksArray(ZeroBasedPos).PositionOfSyncResultInTotalArray), SynchronizationResult)
+        CurrentResult = FoundResultsArray(FoundVisibleResultLinksArray(ZeroBasedPos).PositionOfSyncResultInTotalArray)
         RelativeSubfolderAction = CurrentResult.RelativeNameWithoutShortName
         ' Example: start folder C:\Src, relative folder Sub and short name a.txt give the folder
         ' C:\Src\Sub and the item C:\Src\Sub\a.txt.

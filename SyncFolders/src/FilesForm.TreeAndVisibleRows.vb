@@ -467,7 +467,7 @@ Partial Public Class FilesForm
             ' Tree mode always needs a sort column, so it defaults to column 0, ascending.
             If FilesViewSortByColumnIndex = -1 Then FilesViewSortByColumnIndex = 0
 
-            If FilesViewSortingOrder = 0 Then FilesViewSortingOrder = SortOrder.Ascending
+            If FilesViewSortingOrder = SortOrder.None Then FilesViewSortingOrder = SortOrder.Ascending
 
             If Not IsNothing(ModifyNode) Then
                 'if nothing is selected it is false otherwise true, do not change the AutoExpand
