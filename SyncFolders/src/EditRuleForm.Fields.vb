@@ -84,7 +84,7 @@ Partial Public Class EditRuleForm
     End Sub
 
     Private Sub LinkLabelHistoryFolder_Click(sender As Object, e As EventArgs) Handles LinkLabelHistoryFolder.Click
-        Dim NewVal = BrowseToWindowsFolderAndSetValue(Me, HistoryFolder.Text, LinkLabelHistoryFolder.Parent.PointToScreen(LinkLabelHistoryFolder.Location))
+        Dim NewVal = BrowseForFolder(Me, HistoryFolder.Text, LinkLabelHistoryFolder.Parent.PointToScreen(LinkLabelHistoryFolder.Location))
         ' An empty result means the browse was cancelled, and the old path is kept.
         If NewVal > "" Then HistoryFolder.Text = NewVal
         ' When focus enters the box, the Enter handler saves the browsed path as the old value, so

@@ -344,7 +344,7 @@ Partial Public Class EditRuleForm
     End Sub
 
     Private Sub LabelSourceFolder_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles LabelSourceFolder.LinkClicked
-        Dim SelectedFolder As String = BrowseToWindowsFolderAndSetValue(Me, SourceFolder.Text, LabelSourceFolder.Parent.PointToScreen(LabelSourceFolder.Location))
+        Dim SelectedFolder As String = BrowseForFolder(Me, SourceFolder.Text, LabelSourceFolder.Parent.PointToScreen(LabelSourceFolder.Location))
         ' An empty result means no folder was chosen, so the current text is kept.
         If SelectedFolder > "" Then SourceFolder.Text = SelectedFolder
         ' If the field did not have focus, focusing it raises Enter, which stores the chosen
@@ -352,7 +352,7 @@ Partial Public Class EditRuleForm
         SourceFolder.Focus()
     End Sub
     Private Sub LabelTargetFolder_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles LabelTargetFolder.LinkClicked
-        Dim SelectedFolder As String = BrowseToWindowsFolderAndSetValue(Me, TargetFolder.Text, LabelTargetFolder.Parent.PointToScreen(LabelTargetFolder.Location))
+        Dim SelectedFolder As String = BrowseForFolder(Me, TargetFolder.Text, LabelTargetFolder.Parent.PointToScreen(LabelTargetFolder.Location))
         If SelectedFolder > "" Then TargetFolder.Text = SelectedFolder
         TargetFolder.Focus()
     End Sub

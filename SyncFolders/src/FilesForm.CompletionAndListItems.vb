@@ -27,7 +27,7 @@ Partial Public Class FilesForm
         TimeSpentStopWatch.Stop()
         KeyOfItemCurrentlyBeingProcessed = ""
 
-        MainForm.NotifyIcon1.Icon = My.Resources.SyncFolders_small
+        MainForm.TrayIcon.Icon = My.Resources.SyncFolders_small
 
         EnableDisableFileFormOptionsAtFinish(e.Cancelled)
         MainForm.EnableDisableMainFormOptions(e.Cancelled)
@@ -188,30 +188,30 @@ Partial Public Class FilesForm
         Select Case LoopCount
             Case 1
                 MainForm.ProgressIndicatorImage.BackgroundImage = My.Resources.CircleProgress1
-                MainForm.NotifyIcon1.Icon = My.Resources.SyncFolders_progress1
+                MainForm.TrayIcon.Icon = My.Resources.SyncFolders_progress1
 
             Case 2
                 MainForm.ProgressIndicatorImage.BackgroundImage = My.Resources.CircleProgress2
-                MainForm.NotifyIcon1.Icon = My.Resources.SyncFolders_progress2
+                MainForm.TrayIcon.Icon = My.Resources.SyncFolders_progress2
             Case 3
                 MainForm.ProgressIndicatorImage.BackgroundImage = My.Resources.CircleProgress3
-                MainForm.NotifyIcon1.Icon = My.Resources.SyncFolders_progress3
+                MainForm.TrayIcon.Icon = My.Resources.SyncFolders_progress3
             Case 4
                 MainForm.ProgressIndicatorImage.BackgroundImage = My.Resources.CircleProgress4
-                MainForm.NotifyIcon1.Icon = My.Resources.SyncFolders_progress4
+                MainForm.TrayIcon.Icon = My.Resources.SyncFolders_progress4
             Case 5
                 MainForm.ProgressIndicatorImage.BackgroundImage = My.Resources.CircleProgress5
-                MainForm.NotifyIcon1.Icon = My.Resources.SyncFolders_progress5
+                MainForm.TrayIcon.Icon = My.Resources.SyncFolders_progress5
             Case 6
                 MainForm.ProgressIndicatorImage.BackgroundImage = My.Resources.CircleProgress6
-                MainForm.NotifyIcon1.Icon = My.Resources.SyncFolders_progress6
+                MainForm.TrayIcon.Icon = My.Resources.SyncFolders_progress6
             Case 7
                 MainForm.ProgressIndicatorImage.BackgroundImage = My.Resources.CircleProgress7
-                MainForm.NotifyIcon1.Icon = My.Resources.SyncFolders_progress7
+                MainForm.TrayIcon.Icon = My.Resources.SyncFolders_progress7
 
             Case 8
                 MainForm.ProgressIndicatorImage.BackgroundImage = My.Resources.CircleProgress8
-                MainForm.NotifyIcon1.Icon = My.Resources.SyncFolders_progress8
+                MainForm.TrayIcon.Icon = My.Resources.SyncFolders_progress8
 
         End Select
 
@@ -264,12 +264,12 @@ Partial Public Class FilesForm
                 End If
             End If
 
-            If Not SetNotifyIconText(MainForm.NotifyIcon1, ShowThisString) Then
-                MainForm.NotifyIcon1.Text = IIf(CurrentSimulateOnly, GetResourceString("ToolTipTrayScanningFolders", Nothing, Nothing, Nothing), GetResourceString("ToolTipTraySynchronizingFolders", Nothing, Nothing, Nothing))
+            If Not SetNotifyIconText(MainForm.TrayIcon, ShowThisString) Then
+                MainForm.TrayIcon.Text = IIf(CurrentSimulateOnly, GetResourceString("ToolTipTrayScanningFolders", Nothing, Nothing, Nothing), GetResourceString("ToolTipTraySynchronizingFolders", Nothing, Nothing, Nothing))
             End If
 
         Catch ex As Exception
-            MainForm.NotifyIcon1.Text = IIf(CurrentSimulateOnly, GetResourceString("ToolTipTrayScanningFolders", Nothing, Nothing, Nothing), GetResourceString("ToolTipTraySynchronizingFolders", Nothing, Nothing, Nothing))
+            MainForm.TrayIcon.Text = IIf(CurrentSimulateOnly, GetResourceString("ToolTipTrayScanningFolders", Nothing, Nothing, Nothing), GetResourceString("ToolTipTraySynchronizingFolders", Nothing, Nothing, Nothing))
         End Try
 
         ' Exit is disabled in the tray while a run is active.
@@ -302,7 +302,7 @@ Partial Public Class FilesForm
     End Function
 
     Private Sub HandleNotifyIconAndSystemTrayAtFinish()
-        MainForm.NotifyIcon1.Text = "SyncFolders"
+        MainForm.TrayIcon.Text = "SyncFolders"
         MainForm.SystemTrayStopCurrentProcess.Enabled = False
         MainForm.SystemTrayExitProgram.Enabled = True
     End Sub

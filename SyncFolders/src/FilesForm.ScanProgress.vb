@@ -174,7 +174,7 @@ Partial Public Class FilesForm
         'The data you want to transport to the Userinterface in your progresschanged you store in the UserState property.
         Invoke(New OnProgressChangedDelegate(AddressOf FillViewAndReportProgress), ProgressInfo)
 
-        If ProgressInfo.ListViewItemArray.Count > 0 Then
+        If ProgressInfo.ListViewItems.Count > 0 Then
             pForeGroundProcessIsUpdatingResults = False ' background set back to default after making sure that the downcount =0 so main program will be triggered by the down count anyway
         End If
     End Sub
@@ -202,13 +202,13 @@ Partial Public Class FilesForm
         IsFirstBatch = (FoundResultsArray.Count = 0)
 
         KeyOfItemCurrentlyBeingProcessed = Progress.StatisticsKeyOfItemCurrentlyBeingProcessed
-        If Not Progress.ReportStatisticsOnly AndAlso Progress.ListViewItemArray.Count > 0 Then
+        If Not Progress.ReportStatisticsOnly AndAlso Progress.ListViewItems.Count > 0 Then
             FullPathOfSelectedNode = GetFullPathOfSelectedNode.ToLower ' in the tree explorer only
             'Show information for all starup subfolders in foldersView (not for files on root Level)
-            For ItemIndex = 0 To Progress.ListViewItemArray.Count - 1
+            For ItemIndex = 0 To Progress.ListViewItems.Count - 1
                 'Determine if the item must simply be added or if it must update existing information in the collection
                 NewItemAdded = True
-                TemporaryListViewItemInfo = Progress.ListViewItemArray(ItemIndex)
+                TemporaryListViewItemInfo = Progress.ListViewItems(ItemIndex)
                 ' Only the first item of a batch is looked up as an existing result. If it is
                 ' found, only its message, colour and error flag are refreshed, and the other
                 ' fields keep their earlier values.

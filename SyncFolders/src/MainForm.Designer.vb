@@ -26,7 +26,7 @@ Partial Class MainForm
         Me.DownloadVersionInformationMultipleTimesToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.OpenFileDialog = New System.Windows.Forms.OpenFileDialog()
         Me.SaveFileDialog = New System.Windows.Forms.SaveFileDialog()
-        Me.NotifyIcon1 = New System.Windows.Forms.NotifyIcon(Me.components)
+        Me.TrayIcon = New System.Windows.Forms.NotifyIcon(Me.components)
         Me.SystemTrayMenu = New System.Windows.Forms.ContextMenuStrip(Me.components)
         Me.SystemTrayOpen = New System.Windows.Forms.ToolStripMenuItem()
         Me.SystemTrayStopCurrentProcess = New System.Windows.Forms.ToolStripMenuItem()
@@ -331,11 +331,11 @@ Partial Class MainForm
         Me.DownloadVersionInformationMultipleTimesToolStripMenuItem.Name = "DownloadVersionInformationMultipleTimesToolStripMenuItem"
         Me.DownloadVersionInformationMultipleTimesToolStripMenuItem.Text = "Download version information multiple times"
         '
-        'NotifyIcon1
+        'TrayIcon
         '
-        Me.NotifyIcon1.ContextMenuStrip = Me.SystemTrayMenu
-        Me.NotifyIcon1.Text = "SyncFolders"
-        Me.NotifyIcon1.Visible = True
+        Me.TrayIcon.ContextMenuStrip = Me.SystemTrayMenu
+        Me.TrayIcon.Text = "SyncFolders"
+        Me.TrayIcon.Visible = True
         '
         'SystemTrayMenu
         '
@@ -1389,7 +1389,7 @@ Partial Class MainForm
     Friend WithEvents OpenFileDialog As System.Windows.Forms.OpenFileDialog
     Friend WithEvents SaveFileDialog As System.Windows.Forms.SaveFileDialog
     Friend WithEvents Help As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents NotifyIcon1 As System.Windows.Forms.NotifyIcon
+    Friend WithEvents TrayIcon As System.Windows.Forms.NotifyIcon
     Friend WithEvents SystemTrayMenu As System.Windows.Forms.ContextMenuStrip
     Friend WithEvents SystemTrayOpen As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents SystemTrayStopCurrentProcess As System.Windows.Forms.ToolStripMenuItem

@@ -93,7 +93,7 @@ Partial Public Class MainForm
     SetBannerControls()
     PaintSomePictureBoxesToHideToolStripBorder()
     DetermineMaxLabelSizeOfProgressMessage()
-    NotifyIcon1.Icon = My.Resources.SyncFolders_small
+    TrayIcon.Icon = My.Resources.SyncFolders_small
     SetFormSizeAndColumnHeaders()
     ProgressIndicatorImage.Visible = False
     Rules.UseItemBackColorsOfSyncFolders = True
@@ -323,31 +323,31 @@ Partial Public Class MainForm
   End Sub
 
 #Disable Warning IDE1006 ' Naming Styles
-  Private Sub NotifyIcon1_MouseClick(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles NotifyIcon1.MouseClick
+  Private Sub TrayIcon_MouseClick(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles TrayIcon.MouseClick
 #Enable Warning IDE1006 ' Naming Styles
     If e.Button = MouseButtons.Left Then
       ActivateSyncFolders(False)
     End If
   End Sub
 
-  Private Sub NotifyIcon1_MouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles NotifyIcon1.MouseDoubleClick
+  Private Sub TrayIcon_MouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles TrayIcon.MouseDoubleClick
     If e.Button = MouseButtons.Left Then
       ActivateSyncFolders(False)
     End If
   End Sub
 
 #Disable Warning IDE1006 ' Naming Styles
-  Private Sub NotifyIcon1_BalloonTipClicked(ByVal sender As Object, ByVal e As System.EventArgs) Handles NotifyIcon1.BalloonTipClicked
+  Private Sub TrayIcon_BalloonTipClicked(ByVal sender As Object, ByVal e As System.EventArgs) Handles TrayIcon.BalloonTipClicked
 #Enable Warning IDE1006 ' Naming Styles
     ' The Tag is cleared before acting, so a second click on the same balloon does not ask again.
-    If Not IsNothing(NotifyIcon1.Tag) Then
-      If NotifyIcon1.Tag.trim <> "" Then
-        If NotifyIcon1.Tag = "NewUpdateAvailable" Then
-          NotifyIcon1.Tag = ""
+    If Not IsNothing(TrayIcon.Tag) Then
+      If TrayIcon.Tag.trim <> "" Then
+        If TrayIcon.Tag = "NewUpdateAvailable" Then
+          TrayIcon.Tag = ""
           If Not IsNothing(CheckForUpdateWorker) AndAlso Not CheckForUpdateWorker.IsBusy AndAlso (NewVersionOfSyncFoldersIsAvailable And pCurrentOptions.CheckForUpdatesAutomatically) Then
             AskUserToCloseSyncFoldersAndStartInstallation(True)
           End If
-        ElseIf NotifyIcon1.Tag = "???" Then
+        ElseIf TrayIcon.Tag = "???" Then
         End If
       End If
     End If
@@ -715,10 +715,10 @@ Partial Public Class MainForm
       End If
     Else
       If (Not pCurrentOptions.BackGroundProcessing) AndAlso (NewVersionOfSyncFoldersIsAvailable And pCurrentOptions.CheckForUpdatesAutomatically) Then
-        NotifyIcon1.Tag = "NewUpdateAvailable"
+        TrayIcon.Tag = "NewUpdateAvailable"
         ' The balloon is requested for 15000 ms. The Tag marks which action a click on the balloon
         ' should start.
-        NotifyIcon1.ShowBalloonTip(15000, "SyncFolders", GetResourceString("LabelNewVersionAvailable") & vbCr & GetResourceString("Message0198"), ToolTipIcon.None)
+        TrayIcon.ShowBalloonTip(15000, "SyncFolders", GetResourceString("LabelNewVersionAvailable") & vbCr & GetResourceString("Message0198"), ToolTipIcon.None)
       End If
     End If
     CheckForUpdatesToolStripMenuItem.Enabled = True

@@ -46,13 +46,13 @@ Partial Public Class MainForm
         If Rules.Items.Count > 0 Then
             If pCurrentOptions.BackGroundProcessing Then
                 If Scanning Then
-                    NotifyIcon1.BalloonTipText = GetResourceString("Message0029_1", "'" & FileOrFolderWithoutPath(CurrentFileNameRules) & "'", Nothing, Nothing)
+                    TrayIcon.BalloonTipText = GetResourceString("Message0029_1", "'" & FileOrFolderWithoutPath(CurrentFileNameRules) & "'", Nothing, Nothing)
                 Else
-                    NotifyIcon1.BalloonTipText = GetResourceString("Message0029_2", "'" & FileOrFolderWithoutPath(CurrentFileNameRules) & "'", Nothing, Nothing)
+                    TrayIcon.BalloonTipText = GetResourceString("Message0029_2", "'" & FileOrFolderWithoutPath(CurrentFileNameRules) & "'", Nothing, Nothing)
                 End If
 
                 If pCurrentOptions.ShowAlertMessages <> 0 Then
-                    TaskbarNotifier1.ShowPopUp("SyncFolders", NotifyIcon1.BalloonTipText, 6000, 1000, 1000, TaskBarNotifier.TYPE_OF_POPUP.AppearingFromBottom)
+                    TaskbarNotifier1.ShowPopUp("SyncFolders", TrayIcon.BalloonTipText, 6000, 1000, 1000, TaskBarNotifier.TYPE_OF_POPUP.AppearingFromBottom)
                     ' Block until the popup has hidden itself, pumping messages so it can animate
                     ' and close. Each pass sleeps 10 ms.
                     While TaskbarNotifier1.Visible

@@ -371,7 +371,7 @@ Partial Module SyncLibrary
     ''' Lets the user pick a folder, starting at CurrentFolder. Returns "" when cancelled. Location
     ''' is the screen point of the clicked link; the system dialog places itself.
     ''' </summary>
-    Public Function BrowseToWindowsFolderAndSetValue(ByVal Owner As Form, ByVal CurrentFolder As String, ByVal Location As Point) As String
+    Public Function BrowseForFolder(ByVal Owner As Form, ByVal CurrentFolder As String, ByVal Location As Point) As String
         Using Dialog As New FolderBrowserDialog
             Dialog.SelectedPath = ExpandFileOrPath(CurrentFolder)
             If Dialog.ShowDialog(Owner) = DialogResult.OK Then Return Dialog.SelectedPath

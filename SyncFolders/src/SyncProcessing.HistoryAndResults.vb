@@ -543,13 +543,13 @@ Partial Module SyncProcessing
         End If
 
         ' Add this new row to the matching collection that holds the results
-        CurrentProgressStatistics.ListViewItemArray.Add(ListViewItemInformation)
+        CurrentProgressStatistics.ListViewItems.Add(ListViewItemInformation)
 
         ' The message of the current item is reset for each new row. SetMessageAndColorOfLastEntry
         ' sets it again.
         ProcessingResultMessageCurrentItem = ""
 
-        AddEntryInCollection = CurrentProgressStatistics.ListViewItemArray.Count
+        AddEntryInCollection = CurrentProgressStatistics.ListViewItems.Count
         LogSpecial("AddEntryInCollection(...) out")
         ReportProgressAllInformation(False)
 
@@ -560,14 +560,14 @@ Partial Module SyncProcessing
     ''' </summary>
     Private Sub SetMatchedPositionForMovedFilesOfLastEntry(ByVal iPrimaryKeyOfMatchingFile As String)
 
-        If CurrentProgressStatistics.ListViewItemArray.Count > 0 Then
+        If CurrentProgressStatistics.ListViewItems.Count > 0 Then
 
-            Dim ListViewItemInformation As LISTVIEW_ITEM_INFORMATION = CurrentProgressStatistics.ListViewItemArray(CurrentProgressStatistics.ListViewItemArray.Count - 1)
+            Dim ListViewItemInformation As LISTVIEW_ITEM_INFORMATION = CurrentProgressStatistics.ListViewItems(CurrentProgressStatistics.ListViewItems.Count - 1)
 
             ListViewItemInformation.PrimaryKeyOfMatchingFile = iPrimaryKeyOfMatchingFile
             ' The row is written back so the change also holds when the element type is a value
             ' type.
-            CurrentProgressStatistics.ListViewItemArray(CurrentProgressStatistics.ListViewItemArray.Count - 1) = ListViewItemInformation
+            CurrentProgressStatistics.ListViewItems(CurrentProgressStatistics.ListViewItems.Count - 1) = ListViewItemInformation
 
         End If
     End Sub
@@ -578,9 +578,9 @@ Partial Module SyncProcessing
     ''' </summary>
     Private Sub SetMessageAndColorOfLastEntry(ByVal iMessage As String, ByVal iColor As String)
 
-        If CurrentProgressStatistics.ListViewItemArray.Count > 0 Then
+        If CurrentProgressStatistics.ListViewItems.Count > 0 Then
 
-            Dim ListViewItemInformation As LISTVIEW_ITEM_INFORMATION = CurrentProgressStatistics.ListViewItemArray(CurrentProgressStatistics.ListViewItemArray.Count - 1)
+            Dim ListViewItemInformation As LISTVIEW_ITEM_INFORMATION = CurrentProgressStatistics.ListViewItems(CurrentProgressStatistics.ListViewItems.Count - 1)
 
             If iColor = "Red" Then
                 ListViewItemInformation.ForeColor = Color.Red
@@ -592,7 +592,7 @@ Partial Module SyncProcessing
 
             ProcessingResultMessageCurrentItem = iMessage
 
-            CurrentProgressStatistics.ListViewItemArray(CurrentProgressStatistics.ListViewItemArray.Count - 1) = ListViewItemInformation
+            CurrentProgressStatistics.ListViewItems(CurrentProgressStatistics.ListViewItems.Count - 1) = ListViewItemInformation
 
         End If
     End Sub

@@ -33,7 +33,7 @@ Partial Module SyncProcessing
         CurrentChangedFolderActions = ChangedFolderActions
         CurrentChangedFileActions = ChangedFileActions
         ProcessingStartTime = Date.Now
-        CurrentProgressStatistics.ListViewItemArray = New List(Of LISTVIEW_ITEM_INFORMATION)
+        CurrentProgressStatistics.ListViewItems = New List(Of LISTVIEW_ITEM_INFORMATION)
         ProcessingResultMessageCurrentItem = ""
         StatusBarText = ""
         CopyOrMoveFileProgressPercentage = 0
@@ -123,7 +123,7 @@ Partial Module SyncProcessing
     ''' </summary>
     Friend Sub ReportProgressAllInformation(ByVal Force As Boolean)
         Dim Progress As PROGRESS_INFORMATION
-        Dim Entries As List(Of LISTVIEW_ITEM_INFORMATION) = CurrentProgressStatistics.ListViewItemArray
+        Dim Entries As List(Of LISTVIEW_ITEM_INFORMATION) = CurrentProgressStatistics.ListViewItems
 
         If Not Force AndAlso ProgressReportStopWatch.ElapsedMilliseconds < ProgressReportInterval Then Exit Sub
         ProgressReportStopWatch.Restart()
@@ -134,8 +134,8 @@ Partial Module SyncProcessing
             Progress.StatisticsLastReportedItem = Entries(Entries.Count - 1)
             KeyOfLastProcessedListViewItem = Progress.StatisticsLastReportedItem.PrimaryKey
             Progress.StatisticsKeyOfItemCurrentlyBeingProcessed = KeyOfLastProcessedListViewItem
-            Progress.ListViewItemArray = Entries
-            CurrentProgressStatistics.ListViewItemArray = New List(Of LISTVIEW_ITEM_INFORMATION) From {Entries(Entries.Count - 1)}
+            Progress.ListViewItems = Entries
+            CurrentProgressStatistics.ListViewItems = New List(Of LISTVIEW_ITEM_INFORMATION) From {Entries(Entries.Count - 1)}
         End If
 
         CurrentWorker.ReportProgress(0, Progress)
@@ -147,7 +147,7 @@ Partial Module SyncProcessing
     ''' </summary>
     Private Function GetProgressStatistics() As PROGRESS_INFORMATION
         With GetProgressStatistics
-            .ListViewItemArray = New List(Of LISTVIEW_ITEM_INFORMATION)
+            .ListViewItems = New List(Of LISTVIEW_ITEM_INFORMATION)
             .StatisticsBytesSynchronized = TotalNumberBytesSynchronized
             .StatisticsStatusBarText = StatusBarText
             .StatisticsProgressPercentageCurrentFile = CopyOrMoveFileProgressPercentage

@@ -111,7 +111,7 @@ Partial Module SyncProcessing
         Public StatisticsProcessingResultMessageCurrentItem As String
         Public StatisticsKeyOfItemCurrentlyBeingProcessed As String
         Public StatisticsLastReportedItem As LISTVIEW_ITEM_INFORMATION
-        Public ListViewItemArray As List(Of LISTVIEW_ITEM_INFORMATION)
+        Public ListViewItems As List(Of LISTVIEW_ITEM_INFORMATION)
         Public NumberOfFilesSynchronized As Long
         Public NumberOfFilesDeleted As Long
         Public NumberOfFoundConflicts As Long
